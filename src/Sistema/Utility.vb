@@ -1,0 +1,95 @@
+Imports Belleno.Org.Mentalis.Utilities
+Imports Belleno.Win32
+Imports log4net
+Imports System.Security.Principal
+
+Namespace Sistema
+Public Class Utility
+    Private Shared ReadOnly log As ILog = LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
+
+    'effettua il reboot di windows
+    Public Shared Sub Reboot()
+        WindowsController.ExitWindows(RestartOptions.Reboot, True)
+    End Sub
+
+    'Fornisce il nome della versione di windows corrente
+    Public Shared Function VersioneWindows() As String
+
+        Try
+
+            Dim os As OperatingSystem
+
+            Dim strTemp As String
+
+            strTemp = ""
+
+            os = Environment.OSVersion
+
+            Select Case os.Platform
+                Case PlatformID.Win32Windows
+                    ' Windows 9x versions differ by minor number: 4.0 is 95, 4.10 is 98 and 4.90
+                    ' is Me. Any other minor number leaves the string empty.
+                    Select Case os.Version.Minor
+                        Case 0
+                            strTemp = "Windows 95"
+                        Case 10
+                            Select Case os.Version.Revision.ToString
+                                Case "2222A"
+                                    strTemp = "Windows 98 Second Edition"
+                                Case Else
+                                    strTemp = "Windows 98"
+                            End Select
+                        Case 90
+                            strTemp = "Windows Me"
+                    End Select
+                Case PlatformID.Win32NT
+                    Select Case os.Version.Major
+                        Case 3
+                            strTemp = "Windows NT 3.51"
+                        Case 4
+                            strTemp = "Windows NT 4.0"
+                        Case 5
+                            If os.Version.Minor = 0 Then
+                                ' CheckUserRights looks for this exact text, so changing it
+                                ' changes the administrator check.
+                                strTemp = "Windows 2000"
+                            Else
+                                ' Every 5.x other than 5.0, such as 5.1 and 5.2, is reported as
+                                ' XP.
+                                strTemp = "Windows XP"
+                            End If
+
+                            Dim OsVer As New Win32.SO.OSVERSIONINFO()
+
+                            ' 148 bytes is the ANSI OSVERSIONINFO size: five 4-byte fields (20)
+                            ' plus the 128-character szCSDVersion buffer.
+                            OsVer.dwOSVersionInfoSize = 148
+
+                            Win32.SO.GetVersionEx(OsVer)
+
+                            If (Len(OsVer.szCSDVersion) = 0) Then
+                                strTemp &= " - No Service Pack Installed"
+                            Else
+                                strTemp &= " - " & OsVer.szCSDVersion
+                            End If
+                        ' Every version with major 6 or higher is reported as "Vista", with no
+                        ' service pack text.
+                        Case Is >= 6
+                            strTemp = "Vista"
+                    End Select
+                ' Unknown platforms give an empty string, the same result as a caught exception.
+                Case Else
+                    strTemp = ""
+            End Select
+
+            Return strTemp
+
+        Catch ex As Exception
+            log.Error("#1# Catturata eccezione: " & ex.Message & vbNewLine & "Sorgente eccezione: " & ex.StackTrace)
+            Return ""
+        End Try
+
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,248 @@
+Module StartUp
+    Private ReadOnly log As log4net.ILog = log4net.LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
+
+    Private localizationPath As String = Application.StartupPath & "\Languages\"
+
+    Public Sub CompleteUpdate()
+
+        Dim oldPath As String
+        ' Failures here are swallowed so a locked or protected folder never stops the steps below.
+        Try
+            'elimino la vecchia cartella della lingua italiana non più spedita
+            ' e quindi non più disponibile
+            oldPath = localizationPath & "italiano"
+            If IO.Directory.Exists(oldPath) Then
+                IO.Directory.Delete(oldPath, True)
+            End If
+        Catch ex As UnauthorizedAccessException
+        Catch ex As Exception
+        End Try
+
+        Try
+            ' If this throws, for example on a features file that is too long, the Catch below
+            ' logs #238# and LoadRunOnce is skipped on this start.
+            Dim verFeatIsFound As Boolean = ReadNewFeatures()
+
+            ' -1 means no helper ran, 3 means the helper was missing from the startup folder and
+            ' none ran, anything else is the helper's exit code. Codes other than -1, 0 and 3 are
+            ' not logged.
+            Select Case LoadRunOnce()
+                Case -1
+                    log.Info("Sostituzione NON avvenuta con successo")
+                Case 0
+                    log.Info("Sostituzione avvenuta con successo")
+                Case 3
+                    log.Debug("--debug msg 2--")
+            End Select
+        Catch ex As Exception
+            log.Error("#238# Catturata eccezione: " & ex.Message & ControlChars.CrLf & _
+                      "Sorgente eccezione: " & ex.StackTrace)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' A language not listed falls back to the Italian files. Returns True when the new features
+    ''' were shown and accepted, or when only the old file exists.
+    ''' </summary>
+    Private Function ReadNewFeatures() As Boolean
+
+        Dim NewFeatsFilePath As String = Application.StartupPath & "\NewFeats.txt"
+        Dim OldFeatsFilePath As String = Application.StartupPath & "\OldFeats.txt"
+
+        Select Case main.configMnk.CurrentLanguage
+            Case "italian"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_it.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_it.txt"
+            Case "espanol"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_es.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_es.txt"
+            Case "english"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_en.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_en.txt"
+            Case "deutsch"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_de.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_de.txt"
+            Case "francais"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_fr.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_fr.txt"
+            Case "czech"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_cz.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_cz.txt"
+            Case "slovak"
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_sz.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_sz.txt"
+            Case Else
+                NewFeatsFilePath = Application.StartupPath & "\Manuals\NewFeats_it.txt"
+                OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_it.txt"
+        End Select
+
+        If IO.File.Exists(NewFeatsFilePath) Then
+            ' apro file in lettura
+            Dim FileReaded As IO.StreamReader = IO.File.OpenText(NewFeatsFilePath)
+
+            ' Room for at most 255 lines plus the Nothing that ends the loop; a 256-line file
+            ' writes index 256 and throws IndexOutOfRangeException.
+            Dim ArrayTextReaded(255) As String
+            Dim ActualRead As String
+            Dim LinesNumber As Integer = 0
+
+            Do
+                ActualRead = FileReaded.ReadLine
+                ArrayTextReaded(LinesNumber) = ActualRead
+                LinesNumber += 1
+            Loop While Not (ArrayTextReaded(LinesNumber - 1) Is Nothing)
+
+            ' After the loop LinesNumber is the line count plus one: a 5-line file gives 6 and
+            ' passes 5.
+            Dim UpdateDone As Boolean = DisplayInfo(ArrayTextReaded, LinesNumber - 1, NewFeatsFilePath)
+            ' The reader must be closed before the Move below, since the file cannot be moved
+            ' while it is still open.
+            FileReaded.Close()
+            If UpdateDone Then
+                ' se l'aggiornamento è avvenuto, sposto il file New nel file Old
+
+                Try
+                    ' File.Move throws when the destination exists, so an earlier Old file is
+                    ' removed first.
+                    If IO.File.Exists(OldFeatsFilePath) Then
+                        IO.File.Delete(OldFeatsFilePath)
+                    End If
+
+                    IO.File.Move(NewFeatsFilePath, OldFeatsFilePath)
+                Catch ex As IO.IOException
+                    log.Error("#69# Catturata Eccezione IO: " & ex.Message & ControlChars.CrLf & _
+                              "Sorgente eccezione: " & ex.StackTrace)
+                Catch ex As Exception
+                    log.Error("#70# Catturata eccezione: " & ex.Message & ControlChars.CrLf & _
+                              "Sorgente eccezione: " & ex.StackTrace)
+                End Try
+                ' Returned even if the move failed and was logged; the New file then stays and the
+                ' dialog appears again next start.
+                Return True
+
+            Else
+                ' Any answer other than Yes leaves the New file in place, so the dialog is shown
+                ' again next start.
+                Return False
+            End If
+
+        Else
+            ' verifico la presenza di vecchie feats.
+            ' Le vecchie feats sono già note al programmatore, quindi non vengono visualizzate.
+            If IO.File.Exists(OldFeatsFilePath) Then
+                Return True
+            Else
+                log.Info("Non ci sono nuove caratteristiche")
+                Return False
+            End If
+        End If
+
+
+
+    End Function
+
+    Private Function DisplayInfo(ByVal arrayTxt() As String, ByVal nLine As Integer, ByVal strpath As String) As Boolean
+
+        Dim strTxt As String
+        strTxt = ""
+
+        For ii As Integer = 1 To nLine - 2
+            If arrayTxt(ii) <> "" Then
+                ' Each non-empty line gets CrLf on both sides, so consecutive lines are separated
+                ' by a blank line.
+                strTxt += ControlChars.CrLf & arrayTxt(ii) & ControlChars.CrLf
+            End If
+
+        Next
+
+        Dim frm As New frmNewFeatures(arrayTxt(0), strTxt, arrayTxt(nLine - 1), True)
+        frm.ShowDialog()
+        If frm.DialogResult = DialogResult.Yes Then
+            Return True
+        Else
+            Return False
+        End If
+    End Function
+
+    ''' <summary>
+    ''' Two independent stages: distribute the helper from the startup folder, then run it in the
+    ''' folder of the current certificate.
+    ''' </summary>
+    Private Function LoadRunOnce() As Integer
+        Dim fname As String
+
+        fname = "RunOnce115.exe"
+        LoadRunOnce = -1
+
+        'Riconneto la reference directory
+        If IO.File.Exists(Application.StartupPath & "\" & fname) Then
+            log.Debug("Il file RunOnce.exe esiste!")
+            ' Both DLLs must be in the startup folder, but only the helper and
+            ' Microsoft.Web.Services2.dll are copied, into every subfolder of macros, overwriting
+            ' existing copies.
+            If IO.Directory.Exists(Application.StartupPath & "\macros") AndAlso _
+                     IO.File.Exists(Application.StartupPath & "\Interop.EPASSMDLibFull.dll") AndAlso _
+                     IO.File.Exists(Application.StartupPath & "\Microsoft.Web.Services2.dll") Then
+                Dim srcDir As New IO.DirectoryInfo(Application.StartupPath & "\macros")
+
+                Dim entries As IO.DirectoryInfo() = srcDir.GetDirectories
+                Try
+                    For y As Integer = 0 To entries.Length - 1
+                        ' carico il RunOnce115
+                        IO.File.Copy(Application.StartupPath & "\" & fname, entries(y).FullName & "\" & fname, True)
+                        IO.File.Copy(Application.StartupPath & "\Microsoft.Web.Services2.dll", entries(y).FullName & "\Microsoft.Web.Services2.dll", True)
+                    Next
+                Catch ex As Exception
+                    MsgBox(ex.Message)
+                End Try
+                ' Removing the startup copy makes distribution happen once; later starts return 3
+                ' unless a helper still runs below.
+                IO.File.Delete(Application.StartupPath & "\" & fname)
+            End If
+        Else
+            log.Debug("--debug msg 1--")
+            LoadRunOnce = 3
+        End If
+
+        Try
+            ' Runs even when nothing was distributed now, so a helper copied on an earlier start
+            ' but not yet run still runs.
+            If IO.Directory.Exists(Application.StartupPath & "\macros") Then
+
+                Dim dirmacros_src As New IO.DirectoryInfo(Application.StartupPath & "\macros")
+
+                Dim entries As IO.DirectoryInfo() = dirmacros_src.GetDirectories
+                For y As Integer = 0 To entries.Length - 1
+
+                    ' Only the subfolder whose name equals main.mnkCertificato("") runs its
+                    ' helper.
+                    If entries(y).Name = main.mnkCertificato("") AndAlso IO.File.Exists(entries(y).FullName & "\" & fname) Then
+                        Dim myProcess As New System.Diagnostics.Process
+                        myProcess.StartInfo.FileName = entries(y).FullName & "\" & fname
+                        ' The helper receives the certificate value and the current language
+                        ' joined by ";".
+                        myProcess.StartInfo.Arguments = main.mnkCertificato("") & ";" & main.configMnk.CurrentLanguage
+                        myProcess.StartInfo.RedirectStandardOutput = True
+                        ' UseShellExecute must be False for output redirection to be allowed.
+                        myProcess.StartInfo.UseShellExecute = False
+                        myProcess.StartInfo.CreateNoWindow = False
+                        myProcess.Start()
+                        ' Startup waits here until the helper exits, and its exit code replaces -1
+                        ' or 3.
+                        myProcess.WaitForExit()
+                        LoadRunOnce = myProcess.ExitCode
+                        ' Deleting the helper afterwards keeps it to a single run; File.Delete
+                        ' does not throw when a file is already absent.
+                        IO.File.Delete(entries(y).FullName & "\" & fname)
+                        IO.File.Delete(entries(y).FullName & "\Interop.EPASSMDLibFull.dll")
+                        IO.File.Delete(entries(y).FullName & "\Microsoft.Web.Services2.dll")
+                    End If
+                Next
+            End If
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Function
+
+End Module
