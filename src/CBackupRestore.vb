@@ -503,7 +503,7 @@ Public Class CBackupRestore
                         ' decrypted with DecByteToString instead, and an XML parse checks whether
                         ' the PIN produced readable data.
                         Dim lenW As Integer = IO.File.ByteToFile(identita, files)
-                        lenW = Crypter.DecFile(myCPin.PIN, files, fileXML, Crypter.CryptAlgorithms.Rijndael)
+                        lenW = mySecurity.DecFile(myCPin.PIN, files, fileXML, Crypter.CryptAlgorithms.Rijndael)
                         If lenW.Equals(0) Then
                             lenW = IO.File.FileToString(identitaString, fileXML)
                             System.IO.File.Delete(fileXML)
@@ -594,7 +594,7 @@ Public Class CBackupRestore
                                         Dim tmpFile As String = Me.m_restoreFilePath & "macro.temp"
                                         Dim tmpFileDecrypt As String = Me.m_restoreFilePath & "macro.temp.dec"
                                         IO.File.ByteToFile(encMacro, tmpFile)
-                                        Dim ris As Integer = Crypter.DecFile(myCPin.PIN, tmpFile, tmpFileDecrypt, Crypter.CryptAlgorithms.Rijndael)
+                                        Dim ris As Integer = mySecurity.DecFile(myCPin.PIN, tmpFile, tmpFileDecrypt, Crypter.CryptAlgorithms.Rijndael)
                                         If ris.Equals(0) Then
                                             ' The entry is renamed to the converted file, e.g.
                                             ' "abc.rec" becomes "abc.mrec", so macro.dat points at
@@ -609,7 +609,7 @@ Public Class CBackupRestore
                                         Dim tmpFile As String = Me.m_restoreFilePath & "macro.temp"
                                         Dim tmpFileDecrypt As String = Me.m_restoreFilePath & "macro.temp.dec"
                                         IO.File.ByteToFile(encMacro, tmpFile)
-                                        Dim ris As Integer = Crypter.DecFile(myCPin.PIN, tmpFile, tmpFileDecrypt, Crypter.CryptAlgorithms.Rijndael)
+                                        Dim ris As Integer = mySecurity.DecFile(myCPin.PIN, tmpFile, tmpFileDecrypt, Crypter.CryptAlgorithms.Rijndael)
                                         If ris.Equals(0) Then
                                             Dim xmlTBE As String = Utility.DecryptOldToolbarMacro(tmpFileDecrypt)
                                             macro.MacroFileName = finfo.Name.Substring(0, finfo.Name.LastIndexOf(".")) & ".mmnk"
@@ -794,7 +794,7 @@ Public Class CBackupRestore
                         'Macro supportate con le versioni > della 1.4.0.4 Release Candidate 0
                         'Come per le altre macro si usa il controllo md5 e si scompattano i file in una fase successiva
                         Dim tmpFile As String = Me.m_restoreFilePath & fSource.Name & ".dec"
-                        Dim ris As Integer = Crypter.DecFile(myCPin.PIN, fileSource, tmpFile, Crypter.CryptAlgorithms.Rijndael)
+                        Dim ris As Integer = mySecurity.DecFile(myCPin.PIN, fileSource, tmpFile, Crypter.CryptAlgorithms.Rijndael)
                         If ris.Equals(0) Then
                             iRes = Cryptography.Utility.EncryptFile(tmpFile, destSave.Substring(0, destSave.LastIndexOf(".")) & ".mrec", _
                                                         mnkCertificato.EncryptedKey(myCPin.PIN))
@@ -806,7 +806,7 @@ Public Class CBackupRestore
                             ' Cutting 3 characters and adding "dat" rebuilds the source path.
                             ' Staging "identita.dat" is decrypted to "identita.dec", re-encrypted
                             ' as "identita.mdat", and the .dec file is then deleted.
-                            iRes = Crypter.DecFile(myCPin.PIN, fileSource.Substring(0, fileSource.Length - 3) & "dat", _
+                            iRes = mySecurity.DecFile(myCPin.PIN, fileSource.Substring(0, fileSource.Length - 3) & "dat", _
                                              destSave.Substring(0, destSave.Length - 3) & "dec", _
                                              Crypter.CryptAlgorithms.Rijndael)
 
@@ -1315,7 +1315,7 @@ Public Class CBackupRestore
                             'Macro supportate con le versioni > della 1.4.0.4 Release Candidate 0
                             'Come per le altre macro si usa il controllo md5 e si scompattano i file in una fase successiva
                             Dim tmpFile As String = Me.m_pathBackupRestore & fSource.Name & ".dec"
-                            Dim ris As Integer = Crypter.DecFile(myCPin.PIN, fSource.FullName, tmpFile, Crypter.CryptAlgorithms.Rijndael)
+                            Dim ris As Integer = mySecurity.DecFile(myCPin.PIN, fSource.FullName, tmpFile, Crypter.CryptAlgorithms.Rijndael)
                             If ris.Equals(0) Then
                                 iRes = Cryptography.Utility.EncryptFile(tmpFile, destSave.Substring(0, destSave.LastIndexOf(".")) & ".mrec", _
                                                             mnkCertificato.EncryptedKey(myCPin.PIN))
@@ -1324,7 +1324,7 @@ Public Class CBackupRestore
                         Case ".dat"
                             'macro.dat e config.dat (entrambi In String chiaro)
                             If fSource.Name.Equals("identita.dat") Then
-                                iRes = Crypter.DecFile(myCPin.PIN, fSource.FullName.Substring(0, fSource.FullName.Length - 3) & "dat", _
+                                iRes = mySecurity.DecFile(myCPin.PIN, fSource.FullName.Substring(0, fSource.FullName.Length - 3) & "dat", _
                                                  destSave.Substring(0, destSave.Length - 3) & "dec", _
                                                  Crypter.CryptAlgorithms.Rijndael)
 

@@ -17,7 +17,6 @@ Imports System.Web
 Partial Public Class CBelleno
     Inherits System.Windows.Forms.Form
 
-    Private Const WM_HOTKEY As Integer = &H312  'HOTKEY IN WINUSER.H
 
     'Variabili globali
 
@@ -193,7 +192,7 @@ Partial Public Class CBelleno
         Try
             ' This sets the certificate check for the whole process, so every later HTTPS call
             ' from this process uses CPolicy20.ValidateCertificate, not just provisioning.
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(AddressOf WS_Provisioning_Client.CPolicy20.ValidateCertificate)
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = New System.Net.Security.RemoteCertificateValidationCallback(AddressOf CPolicy20.ValidateCertificate)
 
             Dim frm_provisioning As New ws_ProvisioningBelleno.Attivazione
             Dim EncodeFileContent As String = ""
@@ -213,7 +212,7 @@ Partial Public Class CBelleno
                     frmAttivazione.Password = frm.txtEmailRif.Text
                     Select Case EnrollCert(frmAttivazione)
                         Case 0, 2
-                            frm_provisioning.InviaAttivazioneCompleta(frm.txtEmailRif.Text, frm.txtCodiceLicenza.Text, Sistema.CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
+                            frm_provisioning.InviaAttivazioneCompleta(frm.txtEmailRif.Text, frm.txtCodiceLicenza.Text, CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
                             frm_provisioning.Dispose()
                             frm_provisioning = Nothing
                     End Select
@@ -232,7 +231,7 @@ Partial Public Class CBelleno
                         Dim result As Integer = EnrollCert(frm)
                         Select Case result
                             Case APP_ERR_CODE.APP_ERR_RECORD_FOUND, APP_ERR_CODE.APP_ERR_CERT_ORG_INSERTED
-                                frm_provisioning.InviaAttivazioneCompleta(frm.Password, frm.User, Sistema.CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
+                                frm_provisioning.InviaAttivazioneCompleta(frm.Password, frm.User, CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
                                 frm_provisioning.Dispose()
                                 frm_provisioning = Nothing
                             Case APP_ERR_CODE.APP_ERR_ACTIVE
@@ -252,7 +251,7 @@ Partial Public Class CBelleno
                         fAttiva.Dispose()
                         Select Case EnrollCert(frm)
                             Case 0, 2
-                                frm_provisioning.InviaAttivazioneCompleta(frm.Password, frm.User, Sistema.CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
+                                frm_provisioning.InviaAttivazioneCompleta(frm.Password, frm.User, CLocalizzazione.RecuperaCodiceLingua(main.configMnk.CurrentLanguage), main.idPartner, main.strProductName)
                                 frm_provisioning.Dispose()
                                 frm_provisioning = Nothing
                         End Select

@@ -585,7 +585,7 @@ Partial Public Class CBelleno
 
             ' Intro, quick guide and news availability are decided from file existence at the
             ' moment the menu is built.
-            If IO.File.Exists(Application.StartupPath & "\Intro\_intro.exe") Then
+            If System.IO.File.Exists(Application.StartupPath & "\Intro\_intro.exe") Then
                 m_displayIntro = True
             Else
                 log.Debug("--debug msg 3--: _intro.exe")
@@ -593,7 +593,7 @@ Partial Public Class CBelleno
             End If
 
             Dim guida As String = Help.RecuperaNomeFileAiuto(Help.TIPO_AIUTO.GUIDA_RAPIDA)
-            If IO.File.Exists(guida) Then
+            If System.IO.File.Exists(guida) Then
                 m_displayGuida = True
             Else
                 log.Debug("--debug msg 3--: _" & guida)
@@ -601,7 +601,7 @@ Partial Public Class CBelleno
             End If
 
             Dim novita As String = Help.RecuperaNomeFileAiuto(Help.TIPO_AIUTO.NOVITA)
-            If IO.File.Exists(novita) Then
+            If System.IO.File.Exists(novita) Then
                 m_displayNews = True
             Else
                 log.Debug("--debug msg 3--: _" & novita)

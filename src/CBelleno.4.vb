@@ -110,7 +110,7 @@ Partial Public Class CBelleno
     End Sub
 
     ''' <summary>
-    ''' Sets the Windows-logon submenu from m_statoWindowsLogin. NOT_CONFIGURED hides the
+    ''' Sets the Windows-logon submenu from m_statoWindowsLogin. ASSENTE hides the
     ''' submenu and its separator. A state not listed only leaves both enabled.
     ''' </summary>
     Private Sub SetStatoMenuWindowsLogin()
@@ -121,16 +121,16 @@ Partial Public Class CBelleno
 
             Select Case m_statoWindowsLogin
 
-                Case STATO_WINDOWS_LOGIN.DISCONNECTED
-                    ' Management is enabled only in DISCONNECTED and greyed out in CONNECTED.
+                Case STATO_WINDOWS_LOGIN.ATTIVA
+                    ' Management is enabled only in ATTIVA and greyed out in NON_ATTIVA.
                     m_mnuWLManagement.Enabled = True
                     m_mnuWLStatus.Text = frm_Agent_mnu_WinLogon_Disable
 
-                Case STATO_WINDOWS_LOGIN.CONNECTED
+                Case STATO_WINDOWS_LOGIN.NON_ATTIVA
                     m_mnuWLManagement.Enabled = False
                     m_mnuWLStatus.Text = frm_Agent_mnu_WinLogon_Enable
 
-                Case STATO_WINDOWS_LOGIN.NOT_CONFIGURED
+                Case STATO_WINDOWS_LOGIN.ASSENTE
                     m_mnuItemLine02.Visible = False
                     m_mnuGina.Visible = False
             End Select

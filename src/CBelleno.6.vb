@@ -67,7 +67,7 @@ Partial Public Class CBelleno
                                     'Se il driver client token non è avviato
                                     'Lo si avvia e lo si testa nuovamente
                                     Dim strTmpToken As String = TokenEPass1K.FileDriver
-                                    If IO.File.Exists(strTmpToken) Then
+                                    If System.IO.File.Exists(strTmpToken) Then
                                         ' Any running driver process is killed first, so the
                                         ' restart leaves one instance.
                                         Dim clientToken As System.Diagnostics.Process = TokenEPass1K.DriverTokenAvviato("ep1k_certd")
@@ -130,7 +130,7 @@ Partial Public Class CBelleno
                                         SetShowContextMenu(False, True)
                                         'Chiude il driver client Eutron
                                         Dim strTmpToken As String = TokenEPass1K.FileDriver
-                                        If IO.File.Exists(strTmpToken) Then
+                                        If System.IO.File.Exists(strTmpToken) Then
                                             Dim clientToken As System.Diagnostics.Process = TokenEPass1K.DriverTokenAvviato("ep1k_certd")
                                             If Not clientToken Is Nothing Then
                                                 clientToken.Kill()
@@ -167,7 +167,7 @@ Partial Public Class CBelleno
     End Sub
 #End Region
 
-    Private Delegate Sub HotKeyPressedEventHandler(ByVal sender As Object, ByVal e As HotKeyPressedEventArgs)
+    Public Delegate Sub HotKeyPressedEventHandler(ByVal sender As Object, ByVal e As HotKeyPressedEventArgs)
 
 #Region " Codice generato da Progettazione Window Form "
 

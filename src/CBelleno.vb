@@ -48,7 +48,6 @@ Partial Public Class CBelleno
 
 	Dim WithEvents m_mnkIcon As NotifyIcon
 	Dim WithEvents m_mnkContextMenu As ContextMenu
-	Dim WithEvents m_mnuIdDigitale As MenuItem
 
 	Private m_mnuItemLine00 As MenuItem
 

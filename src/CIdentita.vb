@@ -70,7 +70,7 @@ Public Class CIdentita
                 '************************************************************************************
                 If File.Exists(m_pathDat.Substring(0, m_pathDat.Length - 4) & "dat") Then
                     '*** decripto il file DAT e lo converto come nome
-                    ris = Crypter.DecFile(main.mnkCertificato(""), m_pathDat.Substring(0, m_pathDat.Length - 4) & "dat", m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec", Crypter.CryptAlgorithms.Rijndael)
+                    ris = mySecurity.DecFile(main.mnkCertificato(""), m_pathDat.Substring(0, m_pathDat.Length - 4) & "dat", m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec", Crypter.CryptAlgorithms.Rijndael)
                     '*** leggo il file DEC
                     ris = Belleno.IO.File.FileToString(xmlDAT, m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec")
                     '*** lo ricripto come file nuovo

@@ -5,7 +5,7 @@ Partial Public Class CLocalizzazione
 
 #Region "Attributi privati"
     Private Shared m_rm As ResourceManager
-    Private Shared ReadOnly log As ILog
+    Private Shared ReadOnly log As ILog = LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
 #End Region
 
 #Region "Metodi private"

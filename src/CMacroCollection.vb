@@ -63,7 +63,7 @@ Public Class CMacroCollection
 			' the next run.
 			If System.IO.File.Exists(macrDir & "\data.dat") Then
 				'decrypt the data.dat in the xml file
-				Crypter.DecFile(oldDecKey, macrDir & "\data.dat", macrDir & "\data.xml", Crypter.CryptAlgorithms.Rijndael)
+				mySecurity.DecFile(oldDecKey, macrDir & "\data.dat", macrDir & "\data.xml", Crypter.CryptAlgorithms.Rijndael)
 				'for each child node of the xml file parse and add a new macro to the list
 				'and than add the new macro at the new crypto format
 				If Me.CaricaOldMacros(macrDir & "\data.xml") Then
@@ -73,7 +73,7 @@ Public Class CMacroCollection
 			End If
 			If System.IO.File.Exists(macrDir & "\tb.dat") Then
 				'decrypt the tb.dat in the xml file
-				Crypter.DecFile(oldDecKey, macrDir & "\tb.dat", macrDir & "\tb.xml", Crypter.CryptAlgorithms.Rijndael)
+				mySecurity.DecFile(oldDecKey, macrDir & "\tb.dat", macrDir & "\tb.xml", Crypter.CryptAlgorithms.Rijndael)
 				'for each child node of the xml file parse and add a new macro to the list
 				'and than add the new macro at the new crypto format
 				If Me.CaricaOldMacros(macrDir & "\tb.xml") Then

@@ -747,7 +747,7 @@ Public Class CMobile
         Try
             Dim lenght As Integer = 20000
             Dim bufferPtr As IntPtr = IntPtr.Zero
-            bufferPtr = WindowsLogin.ReadTokenInfo(main.myCPin.PIN.ToCharArray(), lenght)
+            bufferPtr = BellenoUtility.WindowsLogin.ReadTokenInfo(main.myCPin.PIN.ToCharArray(), lenght)
             If Not bufferPtr.Equals(IntPtr.Zero) Then
                 Return True
             Else
@@ -764,7 +764,7 @@ Public Class CMobile
             ' The token record is "user,password,DOMAIN" with the domain upper-cased. A comma
             ' inside user or password would shift the fields.
             Dim tempPwd As String = String.Join(",", New String() {user, pwd, domain.ToUpper})
-            If WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempPwd.ToCharArray(), tempPwd.Length) = -1 Then
+            If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempPwd.ToCharArray(), tempPwd.Length) = -1 Then
                 log.Error("AggiungiUtente - errore sGina")
             End If
             ' Returns True even when the write reports -1; that failure only appears in the log.
@@ -778,7 +778,7 @@ Public Class CMobile
         Try
             Dim lenght As Integer = 20000
             Dim bufferPtr As IntPtr = IntPtr.Zero
-            bufferPtr = WindowsLogin.ReadTokenInfo(main.myCPin.PIN.ToCharArray(), lenght)
+            bufferPtr = BellenoUtility.WindowsLogin.ReadTokenInfo(main.myCPin.PIN.ToCharArray(), lenght)
             If Not bufferPtr.Equals(IntPtr.Zero) Then
                 ' The record is read as ANSI text up to the first null.
                 Dim tempStr As String = Marshal.PtrToStringAnsi(bufferPtr)
@@ -788,7 +788,7 @@ Public Class CMobile
                 tempArr(1) = newPwd
                 tempStr = String.Join(",", tempArr)
 
-                If WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempStr.ToCharArray(), tempStr.Length) = -1 Then
+                If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempStr.ToCharArray(), tempStr.Length) = -1 Then
                     log.Error("CambiaPassword - errore sGina")
                 End If
 

@@ -12,6 +12,12 @@ Public Class CPin
     Private Const DEFAULT_PIN_SESSION As Integer = 3
     Private Const DEFAULT_PIN As String = "12345678"
 
+    ' Esiti di CheckPin: 0 verificato, -1 errore, -2 annullato, -100 tentativi esauriti
+    Public Const PIN_OK As Integer = 0
+    Public Const PIN_NOTDEF As Integer = -1
+    Public Const PIN_ESCAPE As Integer = -2
+    Public Const PIN_WRONG As Integer = -100
+
     Private m_actualPin As String = ""
     Private m_pinRetryLeft As Integer = DEFAULT_PIN_SESSION
     Private m_actualPinLeft As Integer = DEFAULT_PIN_SESSION

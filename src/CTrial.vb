@@ -92,7 +92,7 @@ Public Class CTrial
     Private Function FileToStringBase64(ByVal strNameFile As String) As String
         Dim byteData As Byte() = Nothing
         Try
-            Dim objFile As New IO.FileStream(strNameFile, IO.FileMode.Open, IO.FileAccess.Read)
+            Dim objFile As New System.IO.FileStream(strNameFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
 
             ' Get the binary representation of the file
@@ -127,7 +127,7 @@ Public Class CTrial
 
         strNameCertificate = strNameCertificate.Remove(strNameCertificate.IndexOf("."), 4) & ".dat"
 
-        Dim FileCrittografato As New IO.FileStream(strNameCertificate, IO.FileMode.CreateNew, IO.FileAccess.Write)
+        Dim FileCrittografato As New System.IO.FileStream(strNameCertificate, System.IO.FileMode.CreateNew, System.IO.FileAccess.Write)
 
         ' Write data array to file
         FileCrittografato.Write(MyCipherText, 0, MyCipherText.Length)
@@ -140,12 +140,12 @@ Public Class CTrial
     End Function
 
     Private Function LeggiFileCrittografato(ByVal strNameCertificate As String) As Byte()
-        Dim FileCrittografato As IO.FileStream
+        Dim FileCrittografato As System.IO.FileStream
         Dim MyFile() As Byte = Nothing
 
         Try
             ' Create new FileStream object
-            FileCrittografato = New IO.FileStream(strNameCertificate, IO.FileMode.Open, IO.FileAccess.Read)
+            FileCrittografato = New System.IO.FileStream(strNameCertificate, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
             ' Be sure you set the buffer equal to the data stream's length
             MyFile = New Byte(CInt((FileCrittografato.Length - 1))) {}
@@ -168,7 +168,7 @@ Public Class CTrial
         Dim di As New System.IO.DirectoryInfo(strMacros)
         Dim diar1 As System.IO.DirectoryInfo() = di.GetDirectories
 
-        Dim dra As IO.DirectoryInfo
+        Dim dra As System.IO.DirectoryInfo
         For Each dra In diar1
             dra.Delete(True)
         Next

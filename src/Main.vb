@@ -27,6 +27,22 @@ Module main
     ''' Also written literally in the startup log line in Main, so change both together.
     ''' </summary>
     Public Const APPLICATION_VERSION As String = "2.1"
+
+    ' Mesi dell'anno, nell'ordine della lista dei mesi di frmDate
+    Public Enum MESI
+        Gennaio = 0
+        Febbraio
+        Marzo
+        Aprile
+        Maggio
+        Giugno
+        Luglio
+        Agosto
+        Settembre
+        Ottobre
+        Novembre
+        Dicembre
+    End Enum
 #End Region
 
 #Region "Dichiarazione delle variabili"
@@ -52,8 +68,6 @@ Module main
     Public GENERIC_INFO_XML As String = System.Windows.Forms.Application.StartupPath & "\GenericInfo.dat"
     ' Collezione delle macro
     Public macros As CMacroCollection
-    ' Gestione della tastiera
-    Public keyb As Keyboard
     ' Gestione del certificato e chiave privata (da smart card o disco)
     Public mnkCertificato As Belleno.Security.Certificato
     ' Gestione del PIN
@@ -1039,19 +1053,19 @@ Module main
 
 
             ' These framework checks only write to the log.
-            If FrameworkVersion.IsInstalled(FrameworkVersion.Version.Fw11) Then
+            If FrameworkVersion.IsInstalled(FrameworkVersion.FrameworkVersions.Fw11) Then
                 log.Info("Versione Framework installato: Fw11")
             End If
 
-            If FrameworkVersion.IsInstalled(FrameworkVersion.Version.Fw20) Then
+            If FrameworkVersion.IsInstalled(FrameworkVersion.FrameworkVersions.Fw20) Then
                 log.Info("Versione Framework installato: Fw20")
             End If
 
-            If FrameworkVersion.IsInstalled(FrameworkVersion.Version.Fw30) Then
+            If FrameworkVersion.IsInstalled(FrameworkVersion.FrameworkVersions.Fw30) Then
                 log.Info("Versione Framework installato: Fw30")
             End If
 
-            If FrameworkVersion.IsInstalled(FrameworkVersion.Version.Fw35) Then
+            If FrameworkVersion.IsInstalled(FrameworkVersion.FrameworkVersions.Fw35) Then
                 log.Info("Versione Framework installato: Fw35")
             End If
 

@@ -11,8 +11,8 @@ Module StartUp
             'elimino la vecchia cartella della lingua italiana non più spedita
             ' e quindi non più disponibile
             oldPath = localizationPath & "italiano"
-            If IO.Directory.Exists(oldPath) Then
-                IO.Directory.Delete(oldPath, True)
+            If System.IO.Directory.Exists(oldPath) Then
+                System.IO.Directory.Delete(oldPath, True)
             End If
         Catch ex As UnauthorizedAccessException
         Catch ex As Exception
@@ -77,9 +77,9 @@ Module StartUp
                 OldFeatsFilePath = Application.StartupPath & "\Manuals\OldFeats_it.txt"
         End Select
 
-        If IO.File.Exists(NewFeatsFilePath) Then
+        If System.IO.File.Exists(NewFeatsFilePath) Then
             ' apro file in lettura
-            Dim FileReaded As IO.StreamReader = IO.File.OpenText(NewFeatsFilePath)
+            Dim FileReaded As System.IO.StreamReader = System.IO.File.OpenText(NewFeatsFilePath)
 
             ' Room for at most 255 lines plus the Nothing that ends the loop; a 256-line file
             ' writes index 256 and throws IndexOutOfRangeException.
@@ -105,12 +105,12 @@ Module StartUp
                 Try
                     ' File.Move throws when the destination exists, so an earlier Old file is
                     ' removed first.
-                    If IO.File.Exists(OldFeatsFilePath) Then
-                        IO.File.Delete(OldFeatsFilePath)
+                    If System.IO.File.Exists(OldFeatsFilePath) Then
+                        System.IO.File.Delete(OldFeatsFilePath)
                     End If
 
-                    IO.File.Move(NewFeatsFilePath, OldFeatsFilePath)
-                Catch ex As IO.IOException
+                    System.IO.File.Move(NewFeatsFilePath, OldFeatsFilePath)
+                Catch ex As System.IO.IOException
                     log.Error("#69# Catturata Eccezione IO: " & ex.Message & ControlChars.CrLf & _
                               "Sorgente eccezione: " & ex.StackTrace)
                 Catch ex As Exception
@@ -130,7 +130,7 @@ Module StartUp
         Else
             ' verifico la presenza di vecchie feats.
             ' Le vecchie feats sono già note al programmatore, quindi non vengono visualizzate.
-            If IO.File.Exists(OldFeatsFilePath) Then
+            If System.IO.File.Exists(OldFeatsFilePath) Then
                 Return True
             Else
                 log.Info("Non ci sono nuove caratteristiche")
@@ -176,29 +176,29 @@ Module StartUp
         LoadRunOnce = -1
 
         'Riconneto la reference directory
-        If IO.File.Exists(Application.StartupPath & "\" & fname) Then
+        If System.IO.File.Exists(Application.StartupPath & "\" & fname) Then
             log.Debug("Il file RunOnce.exe esiste!")
             ' Both DLLs must be in the startup folder, but only the helper and
             ' Microsoft.Web.Services2.dll are copied, into every subfolder of macros, overwriting
             ' existing copies.
-            If IO.Directory.Exists(Application.StartupPath & "\macros") AndAlso _
-                     IO.File.Exists(Application.StartupPath & "\Interop.EPASSMDLibFull.dll") AndAlso _
-                     IO.File.Exists(Application.StartupPath & "\Microsoft.Web.Services2.dll") Then
-                Dim srcDir As New IO.DirectoryInfo(Application.StartupPath & "\macros")
+            If System.IO.Directory.Exists(Application.StartupPath & "\macros") AndAlso _
+                     System.IO.File.Exists(Application.StartupPath & "\Interop.EPASSMDLibFull.dll") AndAlso _
+                     System.IO.File.Exists(Application.StartupPath & "\Microsoft.Web.Services2.dll") Then
+                Dim srcDir As New System.IO.DirectoryInfo(Application.StartupPath & "\macros")
 
-                Dim entries As IO.DirectoryInfo() = srcDir.GetDirectories
+                Dim entries As System.IO.DirectoryInfo() = srcDir.GetDirectories
                 Try
                     For y As Integer = 0 To entries.Length - 1
                         ' carico il RunOnce115
-                        IO.File.Copy(Application.StartupPath & "\" & fname, entries(y).FullName & "\" & fname, True)
-                        IO.File.Copy(Application.StartupPath & "\Microsoft.Web.Services2.dll", entries(y).FullName & "\Microsoft.Web.Services2.dll", True)
+                        System.IO.File.Copy(Application.StartupPath & "\" & fname, entries(y).FullName & "\" & fname, True)
+                        System.IO.File.Copy(Application.StartupPath & "\Microsoft.Web.Services2.dll", entries(y).FullName & "\Microsoft.Web.Services2.dll", True)
                     Next
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
                 ' Removing the startup copy makes distribution happen once; later starts return 3
                 ' unless a helper still runs below.
-                IO.File.Delete(Application.StartupPath & "\" & fname)
+                System.IO.File.Delete(Application.StartupPath & "\" & fname)
             End If
         Else
             log.Debug("--debug msg 1--")
@@ -208,16 +208,16 @@ Module StartUp
         Try
             ' Runs even when nothing was distributed now, so a helper copied on an earlier start
             ' but not yet run still runs.
-            If IO.Directory.Exists(Application.StartupPath & "\macros") Then
+            If System.IO.Directory.Exists(Application.StartupPath & "\macros") Then
 
-                Dim dirmacros_src As New IO.DirectoryInfo(Application.StartupPath & "\macros")
+                Dim dirmacros_src As New System.IO.DirectoryInfo(Application.StartupPath & "\macros")
 
-                Dim entries As IO.DirectoryInfo() = dirmacros_src.GetDirectories
+                Dim entries As System.IO.DirectoryInfo() = dirmacros_src.GetDirectories
                 For y As Integer = 0 To entries.Length - 1
 
                     ' Only the subfolder whose name equals main.mnkCertificato("") runs its
                     ' helper.
-                    If entries(y).Name = main.mnkCertificato("") AndAlso IO.File.Exists(entries(y).FullName & "\" & fname) Then
+                    If entries(y).Name = main.mnkCertificato("") AndAlso System.IO.File.Exists(entries(y).FullName & "\" & fname) Then
                         Dim myProcess As New System.Diagnostics.Process
                         myProcess.StartInfo.FileName = entries(y).FullName & "\" & fname
                         ' The helper receives the certificate value and the current language
@@ -234,9 +234,9 @@ Module StartUp
                         LoadRunOnce = myProcess.ExitCode
                         ' Deleting the helper afterwards keeps it to a single run; File.Delete
                         ' does not throw when a file is already absent.
-                        IO.File.Delete(entries(y).FullName & "\" & fname)
-                        IO.File.Delete(entries(y).FullName & "\Interop.EPASSMDLibFull.dll")
-                        IO.File.Delete(entries(y).FullName & "\Microsoft.Web.Services2.dll")
+                        System.IO.File.Delete(entries(y).FullName & "\" & fname)
+                        System.IO.File.Delete(entries(y).FullName & "\Interop.EPASSMDLibFull.dll")
+                        System.IO.File.Delete(entries(y).FullName & "\Microsoft.Web.Services2.dll")
                     End If
                 Next
             End If

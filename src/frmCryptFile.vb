@@ -97,7 +97,7 @@ Partial Public Class frmCryptFile
                 If FileDecrypt = "" Then
                     'messaggio campo testo vuoto
                     log.Debug("il campo deve essere pieno")
-                ElseIf Not IO.File.Exists(FileDecrypt) Then
+                ElseIf Not System.IO.File.Exists(FileDecrypt) Then
                     log.Debug("Il file non esiste")
                 Else
                     Me.Visible = False
@@ -155,7 +155,7 @@ Partial Public Class frmCryptFile
                     ' In decrypt mode FileDecrypt is the .mnk file, so the encrypted file is the
                     ' one deleted. Deletion happens only after a 0 result.
                     If cbDeleteFile.CheckState = CheckState.Checked AndAlso FileFlag = True Then
-                        IO.File.Delete(FileDecrypt)
+                        System.IO.File.Delete(FileDecrypt)
                     End If
                     ' The placeholder is not an existing file, so TextChanged disables the crypt
                     ' button and hides the checkbox.
@@ -183,10 +183,10 @@ Partial Public Class frmCryptFile
     ''' </summary>
     Private Sub txtFile_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFile.TextChanged
         Dim txt As String = txtFile.Text
-        If IO.File.Exists(txt) Then
+        If System.IO.File.Exists(txt) Then
             cbDeleteFile.Visible = True
             cbDeleteFile.CheckState = CheckState.Checked
-            Dim fi As New IO.FileInfo(txt)
+            Dim fi As New System.IO.FileInfo(txt)
             If fi.Extension.ToUpper = ".MNK" Then
                 btnCrypt.Text = frm_CryptFile_Decrittografa
             Else

@@ -25,7 +25,7 @@ Namespace BellenoUtility
         ''' </summary>
         Shared Function ReadTokenInfo(ByVal pin() As Char, ByRef tokenInfoSize As Integer) As IntPtr
             Dim sys As String
-            sys = Sistema.VersioneWindows
+            sys = Sistema.Utility.VersioneWindows
             If sys = "Vista" Then
                 Return ReadTokenInfo_Vista(pin, tokenInfoSize)
             Else
@@ -44,7 +44,7 @@ Namespace BellenoUtility
         ''' </summary>
         Shared Function WriteTokenInfo(ByVal pin() As Char, ByVal tokenInfo() As Char, ByVal TokenInfoSize As Integer) As Integer
             Dim sys As String
-            sys = Sistema.VersioneWindows
+            sys = Sistema.Utility.VersioneWindows
             If sys = "Vista" Then
                 Return WriteTokenInfo_Vista(pin, tokenInfo, TokenInfoSize)
             Else

@@ -170,7 +170,7 @@ Namespace Security
 
                     ' Only 0, 32 and 130 are passed through; every other code becomes -10, so
                     ' callers of this branch see just those values.
-                    Case Certificato.VERSIONE_BELLENO.ONE
+                    Case Certificato.VERSIONE_BELLENO.OFFICE
                         esito = BellenoUtility.ImportCertificate.ImportCertFromMemory(bytePFX, bytePFX.Length, pwdPFX, pinPFX)
 
                         frmWaiting1.Dispose()
@@ -186,7 +186,7 @@ Namespace Security
 
                     ' This branch returns the import result unchanged. Only 1 counts as success,
                     ' and the PFX is saved only after that success.
-                    Case Certificato.VERSIONE_BELLENO.TWO
+                    Case Certificato.VERSIONE_BELLENO.MOBILE
 
                         esito = InvioCertificatoDLL(bytePFX, pwdPFX.ToCharArray)
                         If esito = 1 Then

@@ -26,7 +26,7 @@ Public Class WindowsLogin
             If ImpersonificazioneAmministratore() = True Then
                 Select Case statoWindowsLogin
                     'Abilitazione LogON dopo ctrl + alt + canc
-                    Case CBelleno.STATO_WINDOWS_LOGIN.ENABLE
+                    Case CBelleno.STATO_WINDOWS_LOGIN.NON_ATTIVA
                         ' The mobile edition installs through CMobile from the application folder,
                         ' with no token or PIN check.
                         If mnkCertificato.VersioneBelleno = Certificato.VERSIONE_BELLENO.MOBILE Then
@@ -99,9 +99,9 @@ Public Class WindowsLogin
                                         ' Any existing HCGina.dll in the system folder is removed
                                         ' first. If the file is locked, the failure is only logged
                                         ' and installation still goes ahead.
-                                        If IO.File.Exists(Environment.SystemDirectory & "\HCGina.dll") Then
+                                        If System.IO.File.Exists(Environment.SystemDirectory & "\HCGina.dll") Then
                                             Try
-                                                IO.File.Delete(Environment.SystemDirectory & "\HCGina.dll")
+                                                System.IO.File.Delete(Environment.SystemDirectory & "\HCGina.dll")
                                             Catch ex As Exception
                                                 log.Error("Il file HCGina potrebbe essere bloccato dal S.O.")
                                                 log.Error("Cancellazione HCGina: " & ex.Message)
@@ -161,7 +161,7 @@ Public Class WindowsLogin
                                 ShowTrayError(frm_Agent_bln_err_token, frm_Agent_msg_error_token_absent)
                             End If
                         End If
-                    Case CBelleno.STATO_WINDOWS_LOGIN.DISABLE
+                    Case CBelleno.STATO_WINDOWS_LOGIN.ATTIVA
                         'Disabilitazione LogON dopo ctrl + alt + canc
                         Dim DialogoSure As New frmSure(frm_Sure_lblText)
                         DialogoSure.ShowDialog()

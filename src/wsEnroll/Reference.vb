@@ -139,4 +139,17 @@ Namespace wsEnroll
         Public strCert As String
     End Class
     
+    '''<remarks/>
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>  _
+    Public Enum VERSIONE
+        
+        '''<remarks/>
+        MOBILE
+        
+        '''<remarks/>
+        MOBILE_TOKEN
+        
+        '''<remarks/>
+        TOKEN
+    End Enum
 End Namespace

@@ -877,4 +877,82 @@ Namespace ws_ProvisioningBelleno
         End Property
     End Class
     
+    '''<remarks/>
+    Public Delegate Sub VerificaCodiceCompletedEventHandler(ByVal sender As Object, ByVal e As VerificaCodiceCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub VerificaEmailRifCompletedEventHandler(ByVal sender As Object, ByVal e As VerificaEmailRifCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub RegistraAnagraficaCompletedEventHandler(ByVal sender As Object, ByVal e As RegistraAnagraficaCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub RecuperaAnagraficaCompletedEventHandler(ByVal sender As Object, ByVal e As RecuperaAnagraficaCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub AttivaCodiceCompletedEventHandler(ByVal sender As Object, ByVal e As AttivaCodiceCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub GeneraProductActivationKeyCompletedEventHandler(ByVal sender As Object, ByVal e As GeneraProductActivationKeyCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub SaveChacheCompletedEventHandler(ByVal sender As Object, ByVal e As SaveChacheCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub LoadChacheCLPAKCompletedEventHandler(ByVal sender As Object, ByVal e As LoadChacheCLPAKCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub DELChacheEmailCompletedEventHandler(ByVal sender As Object, ByVal e As DELChacheEmailCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub LoadChacheCLEmailCompletedEventHandler(ByVal sender As Object, ByVal e As LoadChacheCLEmailCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub SendEmailPAKCompletedEventHandler(ByVal sender As Object, ByVal e As SendEmailPAKCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub InviaCredenzialiCompletedEventHandler(ByVal sender As Object, ByVal e As InviaCredenzialiCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub InviaCLfromChacheCompletedEventHandler(ByVal sender As Object, ByVal e As InviaCLfromChacheCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub CompletAttivazioneCompletedEventHandler(ByVal sender As Object, ByVal e As CompletAttivazioneCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub InviaAttivazioneCompletaCompletedEventHandler(ByVal sender As Object, ByVal e As InviaAttivazioneCompletaCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub findIDCLIbyCLCompletedEventHandler(ByVal sender As Object, ByVal e As findIDCLIbyCLCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub getEmailRIFCompletedEventHandler(ByVal sender As Object, ByVal e As getEmailRIFCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub AggiornaUtenzaCompletedEventHandler(ByVal sender As Object, ByVal e As AggiornaUtenzaCompletedEventArgs)
+    
+    '''<remarks/>
+    Public Delegate Sub ResetOrdineCompletedEventHandler(ByVal sender As Object, ByVal e As ResetOrdineCompletedEventArgs)
+    
+    Partial Public Class Attivazione
+        
+        '''<remarks>result di ChacheAttivazione</remarks>
+        Public Enum ResultCache
+            OK = 0
+            DataNotFound = -1
+        End Enum
+        
+        '''<remarks>result di RegistazioneResult</remarks>
+        Public Enum ResultReg
+            OK = 0
+        End Enum
+        
+        '''<remarks>Esito di InviaCLfromChache e InviaCredenziali</remarks>
+        Public Enum EmailCL
+            Errore = 0
+            ErroreImprevisto = 1
+            CLNOTfound = 2
+        End Enum
+    End Class
+    
 End Namespace

@@ -127,4 +127,18 @@ Namespace ws_certEnrollNew
         '''<remarks/>
         Public strCert As String
     End Class
+    
+    '''<remarks/>
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>  _
+    Public Enum VERSIONE
+        
+        '''<remarks/>
+        MOBILE
+        
+        '''<remarks/>
+        MOBILE_TOKEN
+        
+        '''<remarks/>
+        TOKEN
+    End Enum
 End Namespace

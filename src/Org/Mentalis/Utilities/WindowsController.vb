@@ -155,6 +155,35 @@ Public Class WindowsController
 End Class
 
 #Region "Enumeration for various restart methods"
+''' <summary>
+''' LogOff, ShutDown, Reboot and PowerOff are the Win32 EWX flags; Suspend and Hibernate are not.
+''' </summary>
+Public Enum RestartOptions
+    LogOff = 0
+    ShutDown = 1
+    Reboot = 2
+    PowerOff = 8
+    Suspend = -1
+    Hibernate = -2
+End Enum
+
+<StructLayout(LayoutKind.Sequential, Pack:=1)> _
+Public Structure LUID
+    Public LowPart As Int32
+    Public HighPart As Int32
+End Structure
+
+<StructLayout(LayoutKind.Sequential, Pack:=1)> _
+Public Structure LUID_AND_ATTRIBUTES
+    Public pLuid As LUID
+    Public Attributes As Int32
+End Structure
+
+<StructLayout(LayoutKind.Sequential, Pack:=1)> _
+Public Structure TOKEN_PRIVILEGES
+    Public PrivilegeCount As Int32
+    Public Privileges As LUID_AND_ATTRIBUTES
+End Structure
 
 #End Region
 

@@ -1,0 +1,692 @@
+' Scaffolding only: declares what is not written yet, so that the tree builds. Nothing here
+' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
+Imports System.Runtime.InteropServices
+
+#Region "Stage 2: language"
+Partial Public Class CLocalizzazione
+    Public Shared Sub LoadLanguage(ByVal codiceLingua As String, ByVal installazione As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Function LetturaLinguaInstallazione() As String
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Function GetLanguages() As ArrayList
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Function RecuperaCodiceLingua(ByVal lingua As String) As String
+        Throw New NotImplementedException()
+    End Function
+    Private Shared Function StringaDefault(ByVal stringa As String) As String
+        Throw New NotImplementedException()
+    End Function
+End Class
+#End Region
+
+#Region "Stage 3: certificate, PIN, crypto"
+Namespace Security
+    Public Class Certificato
+        Public Enum VERSIONE_BELLENO
+            OFFICE
+            MOBILE
+            TRIAL
+        End Enum
+        Public Sub New()
+        End Sub
+        Public Sub New(ByVal cert As Microsoft.Web.Services2.Security.X509.X509Certificate)
+        End Sub
+        Default Public ReadOnly Property Item(ByVal separatore As String) As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public ReadOnly Property Founded() As Boolean
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public ReadOnly Property NumeroSeriale() As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public ReadOnly Property NomeLPM() As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public ReadOnly Property Email() As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public ReadOnly Property Subject() As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+        Public Property VersioneBelleno() As VERSIONE_BELLENO
+            Get
+                Throw New NotImplementedException()
+            End Get
+            Set(ByVal value As VERSIONE_BELLENO)
+                Throw New NotImplementedException()
+            End Set
+        End Property
+        Public ReadOnly Property EncryptedKey(ByVal pin As String) As String
+            Get
+                Throw New NotImplementedException()
+            End Get
+        End Property
+    End Class
+End Namespace
+
+Public Class Crypter
+    Public Enum CryptAlgorithms
+        Rijndael
+    End Enum
+    Public CryptAlgorithm As CryptAlgorithms
+    Public IV As String
+    Public Key As String
+    Public FileIn As String
+    Public FileOut As String
+    Public Sub Encrypt()
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub Decrypt()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class TripleDES
+    Public Function Encrypt(ByVal plainText As String) As Byte()
+        Throw New NotImplementedException()
+    End Function
+    Public Function Decrypt(ByVal cipherText As Byte()) As String
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class TripleDES2
+    Public key As String
+    Public Function Decrypt(ByVal cipherText As Byte()) As String
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class frmPin
+    Inherits System.Windows.Forms.Form
+    Public PIN As String
+    Public Sub New(ByVal title As String)
+    End Sub
+End Class
+
+Public Class frmPINErrato
+    Inherits System.Windows.Forms.Form
+    Public Tentativi_Parziali As Integer
+    Public Tentativi_Totali As Integer
+    Public Request As String
+End Class
+
+Public Class frmChangePin
+    Inherits System.Windows.Forms.Form
+    Public OldPin As String
+    Public NewPin As String
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal defaultPin As String)
+    End Sub
+End Class
+
+Public Class ThreadCheckPin
+    Public title As String
+    Public res As DialogResult
+    Public PIN As String
+    Public Sub ShowForm()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Module VisualizzazioneMessaggi
+    Public Sub ShowTrayInfo(ByVal title As String, ByVal text As String)
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub ShowTrayError(ByVal title As String, ByVal text As String)
+        Throw New NotImplementedException()
+    End Sub
+End Module
+
+Namespace Sistema
+    Partial Public Class Utility
+        Public Shared Function ForceForegroundWindow(ByVal hWnd As IntPtr) As Boolean
+            Throw New NotImplementedException()
+        End Function
+    End Class
+End Namespace
+
+Namespace Win32
+    Public Class WindowsManagement
+        Public Enum SendMessageTimeoutFlags As Integer
+            SMTO_NORMAL = 0
+            SMTO_BLOCK = 1
+            SMTO_ABORTIFHUNG = 2
+            SMTO_NOTIMEOUTIFNOTHUNG = 8
+        End Enum
+        Public Delegate Function EnumChildProc(ByVal hWnd As IntPtr, ByRef lParam As IntPtr) As Integer
+        Public Declare Function GetForegroundWindow Lib "user32" () As Integer
+        Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As IntPtr) As Boolean
+        Public Declare Auto Function FindWindowEx Lib "user32" (ByVal hWndParent As IntPtr, ByVal hWndChildAfter As IntPtr, ByVal lpszClass As String, ByVal lpszWindow As IntPtr) As IntPtr
+        Public Declare Auto Function FindWindowEx Lib "user32" (ByVal hWndParent As Integer, ByVal hWndChildAfter As Integer, ByVal lpszClass As String, ByVal lpszWindow As String) As Integer
+        Public Declare Function EnumChildWindows Lib "user32" (ByVal hWndParent As IntPtr, ByVal lpEnumFunc As EnumChildProc, ByRef lParam As IntPtr) As Integer
+        Public Declare Auto Function GetClassName Lib "user32" (ByVal hWnd As IntPtr, ByVal lpClassName As System.Text.StringBuilder, ByVal nMaxCount As Integer) As Integer
+        Public Declare Auto Function SendMessage Lib "user32" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Public Declare Auto Function SendMessage Lib "user32" (ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
+        Public Declare Auto Function SendMessageTimeout Lib "user32" (ByVal hWnd As IntPtr, ByVal msg As UInt32, ByVal wParam As UIntPtr, ByVal lParam As IntPtr, ByVal flags As SendMessageTimeoutFlags, ByVal timeout As Integer, ByRef result As UIntPtr) As IntPtr
+        Public Declare Auto Function SendMessageTimeout Lib "user32" (ByVal hWnd As IntPtr, ByVal msg As UInt32, ByVal wParam As Integer, ByVal lParam As Integer, ByVal flags As Integer, ByVal timeout As Integer, ByRef result As Integer) As Integer
+        Public Declare Auto Function RegisterWindowMessage Lib "user32" (ByVal lpString As String) As UInt32
+    End Class
+End Namespace
+#End Region
+
+#Region "Stage 4: web services, activation, trial"
+Namespace wsMacro
+    Public Class CampiMacro
+        Public AppName As String
+        Public FileName As String
+        Public FileSize As Long
+        Public MD5 As String
+        Public WindowClassName As String
+        Public WindowCaption As String
+        Public WindowXPosition As Integer
+        Public WindowYPosition As Integer
+        Public URL As String
+        Public MacroFileName As String
+        Public WindowXDim As Integer
+        Public WindowYDim As Integer
+        Public WindowStatus As Integer
+        Public MacroName As String
+        Public MacroTime As Date
+        Public FrameName As String
+        Public FrameURL As String
+        Public IEToolbarSize As Integer
+    End Class
+    Public Class FileSyn
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+        Public Function StartTransaction(ByVal serialNumber As String, ByVal email As String, ByRef idTrans As String) As Boolean
+            Throw New NotImplementedException()
+        End Function
+        Public Function PutMacro(ByVal idTrans As String, ByVal campi As CampiMacro, ByVal macro As Byte()) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function PutMacro(ByVal idTrans As String, ByVal campi As CampiMacro, ByVal macro As Byte(), ByVal notes As Byte()) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function PutIdentita(ByVal idTrans As String, ByVal identita As Byte()) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function StopBackup(ByVal idTrans As String, ByVal numeroMacro As Integer) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function GetIdentita(ByVal idTrans As String, ByRef identita As Byte()) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function GetMacro(ByVal idTrans As String, ByVal posizione As Integer, ByRef campi As CampiMacro, ByRef macro As Byte(), ByRef notes As Byte()) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function StopRestore(ByVal idTrans As String) As Integer
+            Throw New NotImplementedException()
+        End Function
+        Public Function RecuperoInfoBackup(ByVal datiCertificato As Object(), ByRef infoBackup As Object()) As Boolean
+            Throw New NotImplementedException()
+        End Function
+    End Class
+End Namespace
+
+Namespace wsUpdater
+    Public Class Updater
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+        Public Function CheckUpdate(ByVal versionString As String, ByVal currentVersion As String) As String
+            Throw New NotImplementedException()
+        End Function
+    End Class
+End Namespace
+
+Public Class frmAttivazioneNew
+    Inherits System.Windows.Forms.Form
+    Public User As String = ""
+    Public Password As String = ""
+    Public Email As String = ""
+End Class
+
+Public Class frmNoTokenFound
+    Inherits System.Windows.Forms.Form
+End Class
+
+Public Class frmLicenza
+    Inherits System.Windows.Forms.Form
+End Class
+
+Public Class frmCodeExipred
+    Inherits System.Windows.Forms.Form
+End Class
+#End Region
+
+#Region "Stage 5: tray agent"
+Partial Public Class CBelleno
+    Private Function CompletamentoConfigurazione() As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Sub CloseMe(ByVal code As Integer)
+        Throw New NotImplementedException()
+    End Sub
+    Private Sub SetStatus(ByVal enabled As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+    Private Sub RefreshWinLogonMenu()
+        Throw New NotImplementedException()
+    End Sub
+    Private Sub StartWaiting()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Partial Public Class frmSetup
+    Private Function CheckedSaveOnWeb() As CheckState
+        Throw New NotImplementedException()
+    End Function
+End Class
+#End Region
+
+#Region "Stage 6: main window, macro files"
+Public Class frmBelleno
+    Inherits System.Windows.Forms.Form
+    Public NodeToOpen As String
+    Public Sub New(ByVal agent As CBelleno, ByVal guida As Boolean, ByVal news As Boolean, ByVal intro As Boolean)
+    End Sub
+End Class
+
+Public Class TBMacroFile
+    Public Sub New(ByVal fileName As String, ByVal url As String, ByVal macroName As String, ByVal description As String, ByVal autoFill As Integer)
+    End Sub
+    Public Function FormsCount() As Object()
+        Throw New NotImplementedException()
+    End Function
+    Public Function Load() As System.Xml.XmlDocument
+        Throw New NotImplementedException()
+    End Function
+    Public Function esiste() As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Sub SaveNew(ByVal data As DataTable, ByVal overwrite As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub Update(ByVal data As DataTable, ByVal overwrite As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+    Public Function Modify(ByVal currMacro As CMacro, ByVal newMacro As CMacro) As Integer
+        Throw New NotImplementedException()
+    End Function
+    Public Function checkVersionRegistered(ByVal postData As Object, ByVal formName As String) As Boolean
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class CUrlHideList
+    Public Function ThereIsUrl(ByVal url As String) As Integer
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class CUrlForceList
+    Public Function ThereIsUrl(ByVal url As String) As Integer
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Namespace Sistema
+    Partial Public Class Utility
+        Public Shared Function DecryptOldToolbarMacro(ByVal path As String) As String
+            Throw New NotImplementedException()
+        End Function
+    End Class
+End Namespace
+#End Region
+
+#Region "Stage 7: backup and restore"
+Public Class frmBackupRestore
+    Inherits System.Windows.Forms.Form
+    Public Enum MODE
+        BACKUP
+        RESTORE
+    End Enum
+    Public Modalita As MODE
+    Public NumeroMacroDataBase As Integer
+    Public NumeroMacroBackup As Integer
+    Public DataUltimoBackup As Date
+    Public btnOk As Button
+    Public btnAnnulla As Button
+    Public pbBackupRestore As ProgressBar
+End Class
+
+Public Class frmChoiceMethod
+    Inherits System.Windows.Forms.Form
+    Public typeDestination As Integer
+End Class
+#End Region
+
+#Region "Stage 8: PFX import"
+Public Class frmInputPwd
+    Inherits System.Windows.Forms.Form
+    Public Password As String
+End Class
+#End Region
+
+#Region "Stage 9: help"
+Public Class Help
+    Public Enum TIPO_AIUTO
+        GUIDA_RAPIDA
+        NOVITA
+    End Enum
+    Public Shared Function RecuperaNomeFileAiuto(ByVal tipo As TIPO_AIUTO) As String
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Sub ShowGuida(ByVal avvio As Boolean)
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Sub ShowNews()
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Sub ShowIntro()
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Sub ShowManual()
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Sub ShowSupport()
+        Throw New NotImplementedException()
+    End Sub
+    Public Shared Sub ShowInfo()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class frmNewFeatures
+    Inherits System.Windows.Forms.Form
+    Public Sub New(ByVal title As String, ByVal body As String, ByVal footer As String, ByVal yesNo As Boolean)
+    End Sub
+End Class
+#End Region
+
+#Region "Stage 10: record and play, hot keys"
+Public Class HotKey
+    Public Enum HotKeyModifiers As Integer
+        MOD_ALT = 1
+        MOD_CONTROL = 2
+        MOD_SHIFT = 4
+    End Enum
+    Public Sub New(ByVal name As String, ByVal keyCode As Keys)
+    End Sub
+    Public Sub New(ByVal name As String, ByVal keyCode As Keys, ByVal modifiers As HotKeyModifiers)
+    End Sub
+    Public ReadOnly Property Name() As String
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+    Public ReadOnly Property KeyCode() As Keys
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+    Public ReadOnly Property Modifiers() As HotKeyModifiers
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+    Public ReadOnly Property AtomId() As IntPtr
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+End Class
+
+Public Class HotKeyCollection
+    Implements IEnumerable
+    Public Sub New(ByVal owner As Form)
+    End Sub
+    Public Sub Add(ByVal hk As HotKey)
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub Clear()
+        Throw New NotImplementedException()
+    End Sub
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class HotKeyPressedEventArgs
+    Inherits EventArgs
+    Public Sub New(ByVal hk As HotKey)
+    End Sub
+    Public ReadOnly Property HotKey() As HotKey
+        Get
+            Throw New NotImplementedException()
+        End Get
+    End Property
+End Class
+
+Public Class RecPlay
+    Public SloMoFactor As Integer
+    Public Function IsBusy() As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Function IsRecording() As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Sub Halt()
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub AbortRec()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class HookMessagesHelper
+    Public Sub InstallForceHook(ByVal timer As System.Windows.Forms.Timer, ByVal forzatura As Integer)
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class EnumWindowsItem
+End Class
+
+Public Class HandleWinMessages
+End Class
+
+Public Class Hook
+    ' Journal record (EVENTMSG) passed to CallNextHookEx by the journal hooks.
+    Public Structure typEventMsg
+        Public message As Integer
+        Public paramL As Integer
+        Public paramH As Integer
+        Public time As Integer
+        Public hwnd As Integer
+    End Structure
+End Class
+
+Public Class frmSceltaMacro
+    Inherits System.Windows.Forms.Form
+    Public ListaIndiciMacro As ArrayList
+    Public ListaNomiMacro As ArrayList
+    Public IndexMacro As Integer
+End Class
+
+Partial Public Class CBelleno
+    Private Sub StartRecord()
+        Throw New NotImplementedException()
+    End Sub
+    Private Sub StopRecord()
+        Throw New NotImplementedException()
+    End Sub
+    Private Sub AutoLogin(ByVal index As Integer)
+        Throw New NotImplementedException()
+    End Sub
+    Private Function AutoCheck(ByRef wnd As EnumWindowsItem) As Integer
+        Throw New NotImplementedException()
+    End Function
+    Private Sub FoundMacros(ByVal wnd As EnumWindowsItem, ByVal autoProc As Integer, ByVal indici As ArrayList, ByVal nomi As ArrayList)
+        Throw New NotImplementedException()
+    End Sub
+    Private Function GetCurrentWinProcessIndex() As Integer
+        Throw New NotImplementedException()
+    End Function
+End Class
+#End Region
+
+#Region "Stage 11: Internet Explorer toolbar and Smart Panel"
+Public Class ShellWindowsListener
+    Public Shared ToolBarController As frmController
+    Public Sub EnableToolbar()
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub DisableToolbar()
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub HideToolbar()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class TBUtility
+    Public Shared ToolbarEnable As Boolean
+    Public Shared WinIsShuttingDown As Boolean
+    Public Shared Function FileNametoURL(ByVal fileName As String) As String
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Function saveonsbumbitEnable(ByVal fileName As String) As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Function GenerateFormName(ByVal form As mshtml.IHTMLElement, ByVal formCounter As Integer, ByVal doc As mshtml.HTMLDocumentClass, ByVal nameSuffix As String) As String
+        Throw New NotImplementedException()
+    End Function
+    Public Sub DoSubmit(ByVal form As Object)
+        Throw New NotImplementedException()
+    End Sub
+    Public Function AutoSubmitEnable(ByVal form As DataTable) As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Function setCurrentWindow() As IntPtr
+        Throw New NotImplementedException()
+    End Function
+    Public Function calculateIEToolbarSize(ByVal hWnd As IntPtr) As Integer
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class HTMLParser
+    Public dsPage As DataSet
+    Public FormInSubmit As Integer
+    Public Sub New(ByVal doc As mshtml.HTMLDocumentClass)
+    End Sub
+    Public Sub parseDocument()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class ThreadSaveForm
+    Public Shared askFocus As Boolean
+    Public autofillValue As Integer
+    Public dataToSave As DataTable
+    Public url As String
+    Public filename As String
+    Public Sub Launch()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class ThreadCloseIEController
+    Public url As String
+    Public result As Boolean
+    Public Sub Launch()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class ThreadAlice
+    Public macropath As String
+    Public Sub Launch()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+
+Public Class IEHTMLDocumentEvents
+    Public Sub New(ByVal doc As Object, ByVal macroFile As String, ByVal hwnd As IntPtr, ByVal tabHandle As IntPtr)
+    End Sub
+End Class
+
+Public Class frmAlertAutoFill
+    Inherits System.Windows.Forms.Form
+    Public strUrl As String
+End Class
+
+Public Class frmInfoOldMacro
+    Inherits System.Windows.Forms.Form
+    Public NoViewForm As Boolean
+End Class
+
+Namespace MenuExtender
+    Public Class MenuExtender
+        Inherits System.ComponentModel.Component
+        Public Font As Font
+        Public pImageList As ImageList
+        Public SystemFont As Boolean
+        Public Sub New(ByVal container As System.ComponentModel.IContainer)
+        End Sub
+        Public Sub SetExtEnable(ByVal item As Object, ByVal enable As Boolean)
+            Throw New NotImplementedException()
+        End Sub
+        Public Sub SetImageIndex(ByVal item As Object, ByVal index As Integer)
+            Throw New NotImplementedException()
+        End Sub
+    End Class
+End Namespace
+
+Partial Public Class ButtonExtender
+    Private Sub btnMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Throw New NotImplementedException()
+    End Sub
+End Class
+#End Region
+
+#Region "Stage 12: Windows logon"
+Public Class CGina
+    Public Shared Function GinaInstall(ByRef code As Integer) As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Function SomeUsers() As Boolean
+        Throw New NotImplementedException()
+    End Function
+    Public Shared Function GinaUnistall() As Boolean
+        Throw New NotImplementedException()
+    End Function
+End Class
+
+Public Class frmGinaManager
+    Inherits System.Windows.Forms.Form
+End Class
+
+Public Class frmChangeUser
+    Inherits System.Windows.Forms.Form
+End Class
+
+Public Class AliasAccount
+    Public Sub New(ByVal user As String, ByVal password As String)
+    End Sub
+    Public Sub BeginImpersonation()
+        Throw New NotImplementedException()
+    End Sub
+    Public Sub EndImpersonation()
+        Throw New NotImplementedException()
+    End Sub
+End Class
+#End Region
