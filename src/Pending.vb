@@ -2,26 +2,6 @@
 ' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
 Imports System.Runtime.InteropServices
 
-#Region "Stage 2: language"
-Partial Public Class CLocalizzazione
-    Public Shared Sub LoadLanguage(ByVal codiceLingua As String, ByVal installazione As Boolean)
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Function LetturaLinguaInstallazione() As String
-        Throw New NotImplementedException()
-    End Function
-    Public Shared Function GetLanguages() As ArrayList
-        Throw New NotImplementedException()
-    End Function
-    Public Shared Function RecuperaCodiceLingua(ByVal lingua As String) As String
-        Throw New NotImplementedException()
-    End Function
-    Private Shared Function StringaDefault(ByVal stringa As String) As String
-        Throw New NotImplementedException()
-    End Function
-End Class
-#End Region
-
 #Region "Stage 3: certificate, PIN, crypto"
 Namespace Security
     Public Class Certificato
