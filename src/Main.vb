@@ -176,7 +176,7 @@ Module main
     Public imgAlririo As Image
 
     '--- ICONE
-    Private mnkIcon As NotifyIcon
+    Public mnkIcon As NotifyIcon
 
 
 #Region "Definizione delle variabili di lingua"

@@ -358,6 +358,14 @@ Namespace Security
             End Try
         End Function
 
+        ''' <summary>
+        ''' La regola di GetBellenoCertificates per un certificato solo.
+        ''' </summary>
+        Public Shared Function IsCertificatoBelleno(ByVal cert As X509Certificate) As Boolean
+            Return (cert.GetIssuerName.Equals(CA_STRING_OLD1) OrElse cert.GetIssuerName.Equals(CA_STRING_OLD2) OrElse cert.GetIssuerName.Equals(HYPERCA_STRING)) _
+                AndAlso Not cert.SubjectAlternativeName.Equals("") AndAlso Not cert.GetSerialNumberString.Equals("")
+        End Function
+
 
         ''' <summary>
         ''' Ritorna la colezione dei certificati caricati nel PKCS#12 di Internet Exploprer indipendentemente

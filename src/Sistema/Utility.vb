@@ -91,5 +91,27 @@ Public Class Utility
 
     End Function
 
+    ''' <summary>
+    ''' Porta la finestra in primo piano anche quando il primo piano è di un altro programma:
+    ''' l'input del suo thread viene agganciato a quello del thread in primo piano il tempo della
+    ''' chiamata.
+    ''' </summary>
+    Public Shared Function ForceForegroundWindow(ByVal hWnd As IntPtr) As Boolean
+        Try
+            Dim threadPrimoPiano As Integer = WindowsManagement.GetWindowThreadProcessId(New IntPtr(WindowsManagement.GetForegroundWindow()), IntPtr.Zero)
+            Dim threadApp As Integer = WindowsManagement.GetCurrentThreadId()
+            If threadPrimoPiano = 0 OrElse threadPrimoPiano = threadApp Then
+                Return WindowsManagement.SetForegroundWindow(hWnd)
+            End If
+            WindowsManagement.AttachThreadInput(threadPrimoPiano, threadApp, True)
+            WindowsManagement.BringWindowToTop(hWnd)
+            Dim esito As Boolean = WindowsManagement.SetForegroundWindow(hWnd)
+            WindowsManagement.AttachThreadInput(threadPrimoPiano, threadApp, False)
+            Return esito
+        Catch ex As Exception
+            log.Error("#2# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
+            Return False
+        End Try
+    End Function
 End Class
 End Namespace
