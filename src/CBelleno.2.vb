@@ -305,6 +305,15 @@ Partial Public Class CBelleno
         End Try
     End Sub
 
+    ''' <summary>
+    ''' L'attesa durante l'attivazione: frmWaiting sul thread che la avvia, finché EnrollCert non
+    ''' interrompe il thread.
+    ''' </summary>
+    Private Sub StartWaiting()
+        Dim frm As New frmWaiting(frm_Waiting_Description)
+        frm.ShowDialog()
+    End Sub
+
     Private Function EnrollCert(ByVal nuovaAttivazione As CAttivazione) As Integer
         'VISUALIZZA MESSAGGIO DI WAIT
         Dim thWaiting As New Thread(AddressOf StartWaiting)

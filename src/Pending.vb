@@ -2,89 +2,6 @@
 ' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
 Imports System.Runtime.InteropServices
 
-#Region "Stage 4: web services, activation, trial"
-Namespace wsMacro
-    Public Class CampiMacro
-        Public AppName As String
-        Public FileName As String
-        Public FileSize As Long
-        Public MD5 As String
-        Public WindowClassName As String
-        Public WindowCaption As String
-        Public WindowXPosition As Integer
-        Public WindowYPosition As Integer
-        Public URL As String
-        Public MacroFileName As String
-        Public WindowXDim As Integer
-        Public WindowYDim As Integer
-        Public WindowStatus As Integer
-        Public MacroName As String
-        Public MacroTime As Date
-        Public FrameName As String
-        Public FrameURL As String
-        Public IEToolbarSize As Integer
-    End Class
-    Public Class FileSyn
-        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
-        Public Function StartTransaction(ByVal serialNumber As String, ByVal email As String, ByRef idTrans As String) As Boolean
-            Throw New NotImplementedException()
-        End Function
-        Public Function PutMacro(ByVal idTrans As String, ByVal campi As CampiMacro, ByVal macro As Byte()) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function PutMacro(ByVal idTrans As String, ByVal campi As CampiMacro, ByVal macro As Byte(), ByVal notes As Byte()) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function PutIdentita(ByVal idTrans As String, ByVal identita As Byte()) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function StopBackup(ByVal idTrans As String, ByVal numeroMacro As Integer) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function GetIdentita(ByVal idTrans As String, ByRef identita As Byte()) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function GetMacro(ByVal idTrans As String, ByVal posizione As Integer, ByRef campi As CampiMacro, ByRef macro As Byte(), ByRef notes As Byte()) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function StopRestore(ByVal idTrans As String) As Integer
-            Throw New NotImplementedException()
-        End Function
-        Public Function RecuperoInfoBackup(ByVal datiCertificato As Object(), ByRef infoBackup As Object()) As Boolean
-            Throw New NotImplementedException()
-        End Function
-    End Class
-End Namespace
-
-Namespace wsUpdater
-    Public Class Updater
-        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
-        Public Function CheckUpdate(ByVal versionString As String, ByVal currentVersion As String) As String
-            Throw New NotImplementedException()
-        End Function
-    End Class
-End Namespace
-
-Public Class frmAttivazioneNew
-    Inherits System.Windows.Forms.Form
-    Public User As String = ""
-    Public Password As String = ""
-    Public Email As String = ""
-End Class
-
-Public Class frmNoTokenFound
-    Inherits System.Windows.Forms.Form
-End Class
-
-Public Class frmLicenza
-    Inherits System.Windows.Forms.Form
-End Class
-
-Public Class frmCodeExipred
-    Inherits System.Windows.Forms.Form
-End Class
-#End Region
-
 #Region "Stage 5: tray agent"
 Partial Public Class CBelleno
     Private Function CompletamentoConfigurazione() As Boolean
@@ -97,9 +14,6 @@ Partial Public Class CBelleno
         Throw New NotImplementedException()
     End Sub
     Private Sub RefreshWinLogonMenu()
-        Throw New NotImplementedException()
-    End Sub
-    Private Sub StartWaiting()
         Throw New NotImplementedException()
     End Sub
 End Class

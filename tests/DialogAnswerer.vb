@@ -6,8 +6,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Answers the program's modal dialogs from a background thread while a test runs: types Pin into
-''' frmPin and OldPin/NewPin into frmChangePin, records and closes frmPINErrato, closes other
-''' windows such as message boxes (their titles and buttons are recorded).
+''' frmPin and OldPin/NewPin into frmChangePin, records and closes frmPINErrato and message boxes
+''' (their titles and buttons are recorded).
 ''' </summary>
 Public Class DialogAnswerer
     Implements IDisposable
@@ -35,7 +35,7 @@ Public Class DialogAnswerer
             Catch ex As InvalidOperationException
             End Try
             For Each f As Form In forms
-                If f.Visible AndAlso Not f.IsDisposed AndAlso Not TypeOf f Is frmCryptFile AndAlso Not TypeOf f Is frmSetup AndAlso Not TypeOf f Is frmWaiting Then
+                If f.Visible AndAlso Not f.IsDisposed AndAlso (TypeOf f Is frmPin OrElse TypeOf f Is frmChangePin OrElse TypeOf f Is frmPINErrato OrElse f.GetType().Name = "MessageBoxForm") Then
                     Try
                         f.Invoke(New Action(Sub() Handle(f)))
                     Catch ex As Exception

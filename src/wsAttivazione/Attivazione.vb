@@ -21,7 +21,7 @@ Namespace wsAttivazione
             MyBase.New
             ' Default endpoint only. It can be replaced by assigning Url on an instance before any
             ' call.
-            Me.Url = "https://www.activation-provider.example/webservice/attivazione.asmx"
+            Me.Url = Global.Belleno.My.MySettings.Default.Belleno_wsAttivazione_Attivazione
         End Sub
         
         '''<remarks/>

@@ -21,7 +21,7 @@ Namespace wsEnroll
             MyBase.New
             ' This address is only the default. Callers can assign Url again before a call to
             ' reach a different enrolment endpoint.
-            Me.Url = "https://ca.activation-provider.example/ws_certEnroll/autoenroll.asmx"
+            Me.Url = Global.Belleno.My.MySettings.Default.Belleno_wsEnroll_AutoEnroll
         End Sub
         
         '''<remarks/>

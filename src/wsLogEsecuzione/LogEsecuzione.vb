@@ -24,7 +24,7 @@ Namespace wsLogEsecuzione
             MyBase.New
             ' This is only the default endpoint. Callers may set Url on an instance before the
             ' first call to target another server.
-            Me.Url = "https://logservice.example/webservice/logesecuzione.asmx"
+            Me.Url = Global.Belleno.My.MySettings.Default.Belleno_wsLogEsecuzione_LogEsecuzione
         End Sub
         
         <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/belleno/LogEsecuzione/Log", RequestNamespace:="http://tempuri.org/belleno/LogEsecuzione", ResponseNamespace:="http://tempuri.org/belleno/LogEsecuzione", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _

@@ -69,7 +69,7 @@ Namespace ws_ProvisioningBelleno
             MyBase.New
             ' This goes through the shadowed Url property, so the setter's credential check runs
             ' here as well.
-            Me.Url = "https://ws.example/ws_provisioningbelleno/attivazione.asmx"
+            Me.Url = Global.Belleno.My.MySettings.Default.Belleno_ws_ProvisioningBelleno_Attivazione
             ' For the fixed https address above the host is not localhost, so the Else branch
             ' runs, and default credentials stay at the base class setting.
             If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then

@@ -19,7 +19,7 @@ Namespace ws_certEnrollNew
         Public Sub New()
             MyBase.New
             ' Default endpoint. Setting Url before a call redirects it.
-            Me.Url = "https://ca.certservice.example/ws_CertEnrollNew/autoenroll.asmx"
+            Me.Url = Global.Belleno.My.MySettings.Default.Belleno_ws_certEnrollNew_AutoEnroll
         End Sub
         
         '''<remarks/>

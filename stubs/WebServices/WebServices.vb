@@ -1,0 +1,308 @@
+' Stand-in for the maker's web services, which cannot be had here: the licence, activation and
+' provisioning server (AutoEnroll of ws_certEnrollNew and wsEnroll, the provisioning Attivazione,
+' wsAttivazione) and the update server (wsUpdater.Updater).
+'
+'   mono WebServices.exe <port> <updatesFolder>
+'
+' Listens on http://127.0.0.1:<port>/ (any path) and answers SOAP 1.1 document/literal, wrapped,
+' in the shape the program's proxies read. The operation is found from the SOAPAction header, or
+' from the body's first element when the header is missing. Every request and answer is written
+' to stdout.
+'
+' The licence server always refuses: each operation answers the value its caller reads as not
+' found, not activated, not sent or error, and leaves the ByRef results empty (no certificate, no
+' serials). No argument changes that.
+'
+' The update server answers CheckUpdate(versionString, currentVersion) from the files in
+' <updatesFolder>: the newest file named <versionString>_<version>.<ext> (Office_2.2.zip,
+' Office_Vista_2.2.zip, Trial_1.0.zip) whose version is newer than currentVersion, or "".
+'
+' Operations not listed in Answer (the backup service wsMacro.FileSyn among them) get a SOAP
+' fault. A new operation is one more Case in Answer.
+Option Strict Off
+Option Explicit On
+
+Imports System
+Imports System.IO
+Imports System.Net
+Imports System.Security
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports System.Xml
+
+Module WebServices
+
+    ' Namespaces of the services, as in the proxies' SoapDocumentMethod attributes.
+    Private Const NS_ENROLL As String = "http://tempuri.org/"
+    Private Const NS_PROVISIONING As String = "http://tempuri.org/ws_ProvisioningBelleno/Attivazione"
+    Private Const NS_ATTIVAZIONE As String = "http://tempuri.org/belleno/Attivazione"
+    Private Const NS_UPDATER As String = "http://tempuri.org/belleno/Updater"
+
+    ' Element names of the two Enroll operations (ws_certEnrollNew and wsEnroll); the action is
+    ' the namespace followed by the name.
+    Private Const ENROLL_NEW As String = "Rilascia un CER o un PFX secondo la versione tramite CL e Emailrif del cliente"
+    Private Const ENROLL_OLD As String = "Rilascia un CER o un PFX secondo la versione"
+
+    ' Refusal values, named after the program's own enums.
+    Private Const ENROLL_ERROR As Integer = -1            ' CAttivazione.Attiva passes -1 on as its error -1
+    Private Const COMPLETA_ERROR As Integer = -1          ' CAttivazione.Attiva: -1 turns the result into -7
+    Private Const CODICE_NOT_FOUND As Integer = -2        ' frmRegister.VerificaCodiceLicenza: "code not found"
+    Private Const EMAIL_NOT_VALID As Integer = -2         ' frmRegister.VerificaEmailRiferimento: "e-mail not valid"
+    Private Const CACHE_DATA_NOT_FOUND As Integer = -1    ' Attivazione.ResultCache.DataNotFound
+    Private Const REG_REFUSED As Integer = -1             ' anything but Attivazione.ResultReg.OK (0)
+    Private Const ATTIVA_REFUSED As Integer = -1          ' anything but ResultAttiva.OK (0)
+    Private Const EMAIL_CL_ERRORE As Integer = 0          ' Attivazione.EmailCL.Errore (2, CLNOTfound, is read as "sent")
+
+    Private m_updatesFolder As String
+
+    Sub Main(ByVal args() As String)
+        Dim port As Integer
+        If args.Length < 2 OrElse Not Integer.TryParse(args(0), port) Then
+            Console.Error.WriteLine("usage: mono WebServices.exe <port> <updatesFolder>")
+            Environment.Exit(2)
+        End If
+        m_updatesFolder = Path.GetFullPath(args(1))
+
+        Dim listener As New HttpListener()
+        listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        listener.Start()
+        Console.WriteLine("WebServices listening on http://127.0.0.1:" & port & "/, updates folder " & m_updatesFolder)
+
+        Do
+            Dim ctx As HttpListenerContext = listener.GetContext()
+            Try
+                Serve(ctx)
+            Catch ex As Exception
+                Console.WriteLine("!! " & ex.ToString())
+                Try
+                    ctx.Response.Abort()
+                Catch
+                End Try
+            End Try
+        Loop
+    End Sub
+
+    Private Sub Serve(ByVal ctx As HttpListenerContext)
+        Dim body As String
+        Using reader As New StreamReader(ctx.Request.InputStream, Encoding.UTF8)
+            body = reader.ReadToEnd()
+        End Using
+
+        Dim action As String = If(ctx.Request.Headers("SOAPAction"), "").Trim().Trim(""""c)
+        Dim op As XmlElement = Nothing
+        Try
+            Dim doc As New XmlDocument()
+            doc.LoadXml(body)
+            For Each n As XmlNode In doc.GetElementsByTagName("Body", "http://schemas.xmlsoap.org/soap/envelope/")
+                For Each child As XmlNode In n.ChildNodes
+                    If child.NodeType = XmlNodeType.Element Then
+                        op = CType(child, XmlElement)
+                        Exit For
+                    End If
+                Next
+                Exit For
+            Next
+        Catch ex As XmlException
+            ' Left without an operation: answered with a fault below.
+        End Try
+        If action = "" AndAlso op IsNot Nothing Then
+            action = op.NamespaceURI & If(op.NamespaceURI.EndsWith("/"), "", "/") & XmlConvert.DecodeName(op.LocalName)
+        End If
+
+        Console.WriteLine(">> " & DateTime.Now.ToString("HH:mm:ss") & " " & ctx.Request.HttpMethod & " " & ctx.Request.Url.AbsolutePath & " SOAPAction: " & action)
+        Console.WriteLine(body)
+
+        Dim content As String = Nothing
+        If op IsNot Nothing Then content = Answer(action, op)
+
+        Dim message As String
+        If content IsNot Nothing Then
+            ctx.Response.StatusCode = 200
+            message = SoapEnvelope(content)
+        Else
+            ctx.Response.StatusCode = 500
+            message = SoapEnvelope("<soap:Fault><faultcode>soap:Client</faultcode><faultstring>" & _
+                                SecurityElement.Escape("Operation not handled by this stand-in: " & action) & _
+                                "</faultstring></soap:Fault>")
+        End If
+
+        Console.WriteLine("<< " & ctx.Response.StatusCode)
+        Console.WriteLine(message)
+
+        Dim bytes() As Byte = New UTF8Encoding(False).GetBytes(message)
+        ctx.Response.ContentType = "text/xml; charset=utf-8"
+        ctx.Response.ContentLength64 = bytes.Length
+        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
+        ctx.Response.OutputStream.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The body of the answer to one operation (the "&lt;Op&gt;Response" wrapper), or Nothing
+    ''' when the operation is not handled. Results come first, then the ByRef parameters in the
+    ''' order of the proxy's parameter list.
+    ''' </summary>
+    Private Function Answer(ByVal action As String, ByVal req As XmlElement) As String
+        Select Case action
+
+            ' ---- Licence server: AutoEnroll (ws_certEnrollNew and wsEnroll) ----
+            Case NS_ENROLL & ENROLL_NEW
+                ' ByRef: version, certificate, Lista, IDDettaglioordine. No certificate, no serials.
+                Return Reply(NS_ENROLL, ENROLL_NEW, V(ENROLL_NEW & "Result", ENROLL_ERROR), V("version", "MOBILE"), V("IDDettaglioordine", 0))
+            Case NS_ENROLL & ENROLL_OLD
+                ' ByRef: myUtente, version, certificate, Lista. No user, certificate or serials.
+                Return Reply(NS_ENROLL, ENROLL_OLD, V(ENROLL_OLD & "Result", ENROLL_ERROR), V("version", "MOBILE"))
+            Case NS_ENROLL & "CompletaAttivazione"
+                Return Reply(NS_ENROLL, "CompletaAttivazione", V("CompletaAttivazioneResult", COMPLETA_ERROR))
+            Case NS_ENROLL & "Check"
+                Return Reply(NS_ENROLL, "Check", V("CheckResult", ""))
+
+            ' ---- Licence server: wsAttivazione ----
+            Case NS_ATTIVAZIONE & "/InviaCredenziali"
+                Return Reply(NS_ATTIVAZIONE, "InviaCredenziali", V("InviaCredenzialiResult", EMAIL_CL_ERRORE))
+
+            ' ---- Licence server: provisioning Attivazione ----
+            Case NS_PROVISIONING & "/VerificaCodice"
+                Return Reply(NS_PROVISIONING, "VerificaCodice", E("VerificaCodiceResult", _
+                    V("result", CODICE_NOT_FOUND), V("resultDescription", "Codice licenza non trovato"), _
+                    V("sfCodiceID", ""), V("sfProductId", ""), V("numAttivazioni", 0)))
+            Case NS_PROVISIONING & "/VerificaEmailRif"
+                Return Reply(NS_PROVISIONING, "VerificaEmailRif", E("VerificaEmailRifResult", _
+                    V("result", EMAIL_NOT_VALID), V("resultDescription", "Email non valida"), V("CodiceAssociato", "")))
+            Case NS_PROVISIONING & "/RegistraAnagrafica"
+                Return Reply(NS_PROVISIONING, "RegistraAnagrafica", Registrazione("RegistraAnagraficaResult", "Registrazione non riuscita"))
+            Case NS_PROVISIONING & "/RecuperaAnagrafica"
+                Return Reply(NS_PROVISIONING, "RecuperaAnagrafica", Registrazione("RecuperaAnagraficaResult", "Anagrafica non trovata"))
+            Case NS_PROVISIONING & "/AttivaCodice"
+                Return Reply(NS_PROVISIONING, "AttivaCodice", V("AttivaCodiceResult", ATTIVA_REFUSED))
+            Case NS_PROVISIONING & "/GeneraProductActivationKey"
+                Return Reply(NS_PROVISIONING, "GeneraProductActivationKey", V("GeneraProductActivationKeyResult", ""))
+            Case NS_PROVISIONING & "/SaveChache"
+                Return Reply(NS_PROVISIONING, "SaveChache", V("SaveChacheResult", False))
+            Case NS_PROVISIONING & "/LoadChacheCLPAK"
+                Return Reply(NS_PROVISIONING, "LoadChacheCLPAK", Cache("LoadChacheCLPAKResult"))
+            Case NS_PROVISIONING & "/LoadChacheCLEmail"
+                Return Reply(NS_PROVISIONING, "LoadChacheCLEmail", Cache("LoadChacheCLEmailResult"))
+            Case NS_PROVISIONING & "/DELChacheEmail"
+                Return Reply(NS_PROVISIONING, "DELChacheEmail", V("DELChacheEmailResult", CACHE_DATA_NOT_FOUND))
+            Case NS_PROVISIONING & "/SendEmailPAK"
+                Return Reply(NS_PROVISIONING, "SendEmailPAK", V("SendEmailPAKResult", False))
+            Case NS_PROVISIONING & "/InviaCredenziali"
+                Return Reply(NS_PROVISIONING, "InviaCredenziali", V("InviaCredenzialiResult", EMAIL_CL_ERRORE))
+            Case NS_PROVISIONING & "/InviaCLfromChache"
+                Return Reply(NS_PROVISIONING, "InviaCLfromChache", V("InviaCLfromChacheResult", EMAIL_CL_ERRORE))
+            Case NS_PROVISIONING & "/CompletAttivazione"
+                Return Reply(NS_PROVISIONING, "CompletAttivazione", V("CompletAttivazioneResult", False))
+            Case NS_PROVISIONING & "/InviaAttivazioneCompleta"
+                Return Reply(NS_PROVISIONING, "InviaAttivazioneCompleta", V("InviaAttivazioneCompletaResult", EMAIL_CL_ERRORE))
+            Case NS_PROVISIONING & "/findIDCLIbyCL"
+                ' frmRegister.RecuperaVeccchioCli reads every id <= 0 as "no previous client".
+                Return Reply(NS_PROVISIONING, "findIDCLIbyCL", V("findIDCLIbyCLResult", 0))
+            Case NS_PROVISIONING & "/getEmailRIF"
+                ' frmProductKey.CLJustUsed compares it with the cached e-mail: never equal.
+                Return Reply(NS_PROVISIONING, "getEmailRIF", V("getEmailRIFResult", ""))
+            Case NS_PROVISIONING & "/AggiornaUtenza"
+                ' frmProductKey.UpdateUtenza reads it with CBool: "False" is a clean failure.
+                Return Reply(NS_PROVISIONING, "AggiornaUtenza", V("AggiornaUtenzaResult", "False"))
+            Case NS_PROVISIONING & "/ResetOrdine"
+                Return Reply(NS_PROVISIONING, "ResetOrdine", V("ResetOrdineResult", False))
+
+            ' ---- Update server ----
+            Case NS_UPDATER & "/CheckUpdate"
+                Return Reply(NS_UPDATER, "CheckUpdate", V("CheckUpdateResult", NewestUpdate(Arg(req, "versionString"), Arg(req, "currentVersion"))))
+
+            Case Else
+                Return Nothing
+        End Select
+    End Function
+
+    ''' <summary>A refused RegistazioneResult: result not OK, no user, IDClienteSQL 0.</summary>
+    Private Function Registrazione(ByVal name As String, ByVal description As String) As String
+        Return E(name, V("result", REG_REFUSED), V("resultDescription", description), V("nome", ""), V("cognome", ""), _
+                 V("username", ""), V("password", ""), V("email", ""), V("sfID", ""), V("sfIDAccount", ""), V("IDClienteSQL", 0))
+    End Function
+
+    ''' <summary>A ChacheAttivazione with result DataNotFound and nothing in it.</summary>
+    Private Function Cache(ByVal name As String) As String
+        Return E(name, V("result", CACHE_DATA_NOT_FOUND), V("resultDescription", "Dati non trovati"), V("CodiceLicenza", ""), _
+                 V("PAK", ""), V("EmailRif", ""), V("Nome", ""), V("Cognome", ""), V("oldIDCli", 0), V("CambioCL", ""))
+    End Function
+
+    ''' <summary>
+    ''' The name of the newest file in the updates folder named &lt;edition&gt;_&lt;version&gt;.&lt;ext&gt;
+    ''' whose version is newer than current, or "". The edition must match exactly, so "Office"
+    ''' does not take "Office_Vista_2.2.zip". An empty or unparsable current version makes every
+    ''' version newer. Versions compare with missing parts as 0 (2.2 = 2.2.0).
+    ''' </summary>
+    Private Function NewestUpdate(ByVal edition As String, ByVal current As String) As String
+        If Not Directory.Exists(m_updatesFolder) Then Return ""
+
+        Dim currentVersion As Version = ParseVersion(If(current, "").Trim())
+        Dim pattern As New Regex("^" & Regex.Escape(If(edition, "")) & "_(\d+(?:\.\d+){1,3})\.([A-Za-z][A-Za-z0-9]*)$")
+        Dim best As Version = Nothing
+        Dim bestName As String = ""
+
+        For Each filePath As String In Directory.GetFiles(m_updatesFolder)
+            Dim name As String = Path.GetFileName(filePath)
+            Dim m As Match = pattern.Match(name)
+            If Not m.Success Then Continue For
+            Dim found As Version = ParseVersion(m.Groups(1).Value)
+            If found Is Nothing Then Continue For
+            If currentVersion IsNot Nothing AndAlso found <= currentVersion Then Continue For
+            ' Equal versions (Office_2.2.zip, Office_2.2.0.exe): the ordinal first name, so the
+            ' answer does not depend on the order the folder is listed in.
+            If best Is Nothing OrElse found > best OrElse (found = best AndAlso String.CompareOrdinal(name, bestName) < 0) Then
+                best = found
+                bestName = name
+            End If
+        Next
+        Return bestName
+    End Function
+
+    ''' <summary>A version with missing parts set to 0, or Nothing when s is not one.</summary>
+    Private Function ParseVersion(ByVal s As String) As Version
+        Dim parsed As Version = Nothing
+        If Regex.IsMatch(s, "^\d+$") Then s &= ".0"
+        If Not Version.TryParse(s, parsed) Then Return Nothing
+        Return New Version(parsed.Major, parsed.Minor, Math.Max(parsed.Build, 0), Math.Max(parsed.Revision, 0))
+    End Function
+
+    ''' <summary>The text of the request parameter with this local name, or "".</summary>
+    Private Function Arg(ByVal req As XmlElement, ByVal name As String) As String
+        For Each child As XmlNode In req.ChildNodes
+            If child.NodeType = XmlNodeType.Element AndAlso XmlConvert.DecodeName(child.LocalName) = name Then Return child.InnerText
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>The "&lt;op&gt;Response" wrapper in the service namespace, around the parts.</summary>
+    Private Function Reply(ByVal ns As String, ByVal operation As String, ByVal ParamArray parts() As String) As String
+        Dim tag As String = XmlConvert.EncodeLocalName(operation & "Response")
+        Return "<" & tag & " xmlns=""" & ns & """>" & String.Concat(parts) & "</" & tag & ">"
+    End Function
+
+    ''' <summary>An element holding other elements (a complex type).</summary>
+    Private Function E(ByVal name As String, ByVal ParamArray children() As String) As String
+        Dim tag As String = XmlConvert.EncodeLocalName(name)
+        Return "<" & tag & ">" & String.Concat(children) & "</" & tag & ">"
+    End Function
+
+    ''' <summary>An element holding a simple value, written as XML Schema writes it.</summary>
+    Private Function V(ByVal name As String, ByVal value As Object) As String
+        Dim text As String
+        If TypeOf value Is Boolean Then
+            text = XmlConvert.ToString(CBool(value))
+        ElseIf TypeOf value Is Integer Then
+            text = XmlConvert.ToString(CInt(value))
+        Else
+            text = SecurityElement.Escape(CStr(value))
+        End If
+        Return E(name, text)
+    End Function
+
+    Private Function SoapEnvelope(ByVal content As String) As String
+        Return "<?xml version=""1.0"" encoding=""utf-8""?>" & _
+               "<soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/"" xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"">" & _
+               "<soap:Body>" & content & "</soap:Body></soap:Envelope>"
+    End Function
+
+End Module
