@@ -2,29 +2,6 @@
 ' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
 Imports System.Runtime.InteropServices
 
-#Region "Stage 5: tray agent"
-Partial Public Class CBelleno
-    Private Function CompletamentoConfigurazione() As Boolean
-        Throw New NotImplementedException()
-    End Function
-    Public Sub CloseMe(ByVal code As Integer)
-        Throw New NotImplementedException()
-    End Sub
-    Private Sub SetStatus(ByVal enabled As Boolean)
-        Throw New NotImplementedException()
-    End Sub
-    Private Sub RefreshWinLogonMenu()
-        Throw New NotImplementedException()
-    End Sub
-End Class
-
-Partial Public Class frmSetup
-    Private Function CheckedSaveOnWeb() As CheckState
-        Throw New NotImplementedException()
-    End Function
-End Class
-#End Region
-
 #Region "Stage 6: main window, macro files"
 Public Class frmBelleno
     Inherits System.Windows.Forms.Form
@@ -60,12 +37,16 @@ Public Class TBMacroFile
 End Class
 
 Public Class CUrlHideList
+    Public Sub New(ByVal pathFile As String)
+    End Sub
     Public Function ThereIsUrl(ByVal url As String) As Integer
         Throw New NotImplementedException()
     End Function
 End Class
 
 Public Class CUrlForceList
+    Public Sub New(ByVal pathFile As String)
+    End Sub
     Public Function ThereIsUrl(ByVal url As String) As Integer
         Throw New NotImplementedException()
     End Function
@@ -110,14 +91,7 @@ End Class
 #End Region
 
 #Region "Stage 9: help"
-Public Class Help
-    Public Enum TIPO_AIUTO
-        GUIDA_RAPIDA
-        NOVITA
-    End Enum
-    Public Shared Function RecuperaNomeFileAiuto(ByVal tipo As TIPO_AIUTO) As String
-        Throw New NotImplementedException()
-    End Function
+Partial Public Class Help
     Public Shared Sub ShowGuida(ByVal avvio As Boolean)
         Throw New NotImplementedException()
     End Sub
@@ -146,63 +120,8 @@ End Class
 #End Region
 
 #Region "Stage 10: record and play, hot keys"
-Public Class HotKey
-    Public Enum HotKeyModifiers As Integer
-        MOD_ALT = 1
-        MOD_CONTROL = 2
-        MOD_SHIFT = 4
-    End Enum
-    Public Sub New(ByVal name As String, ByVal keyCode As Keys)
-    End Sub
-    Public Sub New(ByVal name As String, ByVal keyCode As Keys, ByVal modifiers As HotKeyModifiers)
-    End Sub
-    Public ReadOnly Property Name() As String
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public ReadOnly Property KeyCode() As Keys
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public ReadOnly Property Modifiers() As HotKeyModifiers
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-    Public ReadOnly Property AtomId() As IntPtr
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-End Class
 
-Public Class HotKeyCollection
-    Implements IEnumerable
-    Public Sub New(ByVal owner As Form)
-    End Sub
-    Public Sub Add(ByVal hk As HotKey)
-        Throw New NotImplementedException()
-    End Sub
-    Public Sub Clear()
-        Throw New NotImplementedException()
-    End Sub
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Throw New NotImplementedException()
-    End Function
-End Class
 
-Public Class HotKeyPressedEventArgs
-    Inherits EventArgs
-    Public Sub New(ByVal hk As HotKey)
-    End Sub
-    Public ReadOnly Property HotKey() As HotKey
-        Get
-            Throw New NotImplementedException()
-        End Get
-    End Property
-End Class
 
 Public Class RecPlay
     Public SloMoFactor As Integer
@@ -273,18 +192,6 @@ End Class
 #End Region
 
 #Region "Stage 11: Internet Explorer toolbar and Smart Panel"
-Public Class ShellWindowsListener
-    Public Shared ToolBarController As frmController
-    Public Sub EnableToolbar()
-        Throw New NotImplementedException()
-    End Sub
-    Public Sub DisableToolbar()
-        Throw New NotImplementedException()
-    End Sub
-    Public Sub HideToolbar()
-        Throw New NotImplementedException()
-    End Sub
-End Class
 
 Public Class TBUtility
     Public Shared ToolbarEnable As Boolean

@@ -213,6 +213,11 @@ Public Class frmSetup
         startupKey.Close()
     End Function
 
+    Private Function CheckedSaveOnWeb() As CheckState
+        If configMnk.SaveOnSubmit Then Return CheckState.Checked
+        Return CheckState.Unchecked
+    End Function
+
     Private Sub chkIEUrlExpire_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIEUrlExpire.Click
         btnClose.Enabled = True
         configMnk.ExpireIE = chkIEUrlExpire.Checked

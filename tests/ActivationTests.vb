@@ -16,7 +16,7 @@ Public Class ActivationTests
             attivazione.User = "AB123-CD456"
             attivazione.Password = "mario@example.com"
             Assert.Equal(CInt(APP_ERR_CODE.APP_ERR_INIT), attivazione.Attiva())
-            Assert.True(server.Received("Enroll"))
+            Assert.True(server.Received("Rilascia"))
 
             attivazione.User = ""
             Assert.Equal(-15, attivazione.Attiva())

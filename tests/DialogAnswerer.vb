@@ -6,8 +6,9 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Answers the program's modal dialogs from a background thread while a test runs: types Pin into
-''' frmPin and OldPin/NewPin into frmChangePin, records and closes frmPINErrato and message boxes
-''' (their titles and buttons are recorded).
+''' frmPin, OldPin/NewPin into frmChangePin, Licence/Email into frmAttivazioneNew, records and
+''' closes frmPINErrato, and answers message boxes with the next of Buttons (else the first
+''' button). Custom handles forms of the type CustomFor. What it saw is in Seen.
 ''' </summary>
 Public Class DialogAnswerer
     Implements IDisposable
@@ -15,6 +16,11 @@ Public Class DialogAnswerer
     Public Pin As String = ""
     Public OldPin As String = ""
     Public NewPin As String = ""
+    Public Licence As String = ""
+    Public Email As String = ""
+    Public ReadOnly Buttons As New Queue(Of String)
+    Public Custom As Func(Of Form, Boolean) = Function(f) False
+    Public CustomFor As Type
     Public ReadOnly Seen As New List(Of String)
     Private m_stop As Boolean
     Private ReadOnly m_thread As Thread
@@ -35,7 +41,7 @@ Public Class DialogAnswerer
             Catch ex As InvalidOperationException
             End Try
             For Each f As Form In forms
-                If f.Visible AndAlso Not f.IsDisposed AndAlso (TypeOf f Is frmPin OrElse TypeOf f Is frmChangePin OrElse TypeOf f Is frmPINErrato OrElse f.GetType().Name = "MessageBoxForm") Then
+                If f.Visible AndAlso Not f.IsDisposed AndAlso Answers(f) Then
                     Try
                         f.Invoke(New Action(Sub() Handle(f)))
                     Catch ex As Exception
@@ -46,8 +52,14 @@ Public Class DialogAnswerer
         End While
     End Sub
 
+    ' Only the dialogs answered here are touched (a form whose thread has ended would block Invoke).
+    Private Function Answers(ByVal f As Form) As Boolean
+        Return TypeOf f Is frmPin OrElse TypeOf f Is frmChangePin OrElse TypeOf f Is frmAttivazioneNew OrElse _
+            TypeOf f Is frmPINErrato OrElse f.GetType().Name = "MessageBoxForm" OrElse f.GetType() Is CustomFor
+    End Function
+
     Private Sub Handle(ByVal f As Form)
-        If Not f.Visible Then Return
+        If Not f.Visible OrElse Custom(f) Then Return
         If TypeOf f Is frmPin Then
             Dim frm As frmPin = CType(f, frmPin)
             Seen.Add("pin")
@@ -60,13 +72,21 @@ Public Class DialogAnswerer
             frm.txtNewPin.Text = NewPin
             frm.txtConfirm.Text = NewPin
             frm.btnOk.PerformClick()
+        ElseIf TypeOf f Is frmAttivazioneNew Then
+            Dim frm As frmAttivazioneNew = CType(f, frmAttivazioneNew)
+            Seen.Add("attivazione")
+            frm.txtCodiceLicenza.Text = Licence
+            frm.txtEmailRif.Text = Email
+            frm.btnAttiva.PerformClick()
         ElseIf TypeOf f Is frmPINErrato Then
             Dim frm As frmPINErrato = CType(f, frmPINErrato)
             Seen.Add("errato " & frm.Tentativi_Parziali & "/" & frm.Tentativi_Totali)
             frm.Close()
-        Else
-            Seen.Add(f.Text & ": " & String.Join(" ", (From c As Control In f.Controls Select c.Text)))
-            f.Close()
+        ElseIf f.GetType().Name = "MessageBoxForm" Then
+            Dim shown As List(Of Button) = (From c As Control In f.Controls Where TypeOf c Is Button Select CType(c, Button)).ToList()
+            Seen.Add(f.Text & ": " & String.Join(" ", (From b In shown Select b.Text)))
+            Dim wanted As String = If(Buttons.Count > 0, Buttons.Dequeue(), shown(0).Text)
+            shown.Find(Function(b) b.Text = wanted).PerformClick()
         End If
     End Sub
 

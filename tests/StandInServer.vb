@@ -13,6 +13,7 @@ Public Class StandInServer
     Private ReadOnly m_process As Process
     Private ReadOnly m_log As New List(Of String)
     Public ReadOnly UpdatesFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+    Public ReadOnly Address As String
 
     Public Sub New()
         Directory.CreateDirectory(UpdatesFolder)
@@ -39,8 +40,9 @@ Public Class StandInServer
                 Threading.Thread.Sleep(100)
             End Try
         Next
+        Address = "http://127.0.0.1:" & port & "/"
         For Each p As System.Configuration.SettingsProperty In Global.Belleno.My.MySettings.Default.Properties
-            Global.Belleno.My.MySettings.Default(p.Name) = "http://127.0.0.1:" & port & "/" & p.Name
+            Global.Belleno.My.MySettings.Default(p.Name) = Address & p.Name
         Next
     End Sub
 

@@ -19,6 +19,10 @@
 '
 ' Operations not listed in Answer (the backup service wsMacro.FileSyn among them) get a SOAP
 ' fault. A new operation is one more Case in Answer.
+'
+' Besides SOAP, a plain HTTP GET of /updates/<name> answers the file <name> of <updatesFolder>
+' (what MnkServices.exe get_update downloads), or 404 when there is no such file or the name
+' has a path part.
 Option Strict Off
 Option Explicit On
 
@@ -83,6 +87,13 @@ Module WebServices
     End Sub
 
     Private Sub Serve(ByVal ctx As HttpListenerContext)
+        ' The path as sent: Request.Url has its escapes already undone (%23 would end the path).
+        Dim rawPath As String = ctx.Request.RawUrl.Split("?"c)(0)
+        If ctx.Request.HttpMethod = "GET" AndAlso rawPath.StartsWith("/updates/") Then
+            ServeUpdateFile(ctx, Uri.UnescapeDataString(rawPath.Substring("/updates/".Length)))
+            Return
+        End If
+
         Dim body As String
         Using reader As New StreamReader(ctx.Request.InputStream, Encoding.UTF8)
             body = reader.ReadToEnd()
@@ -133,6 +144,28 @@ Module WebServices
         ctx.Response.ContentType = "text/xml; charset=utf-8"
         ctx.Response.ContentLength64 = bytes.Length
         ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
+        ctx.Response.OutputStream.Close()
+    End Sub
+
+    ''' <summary>GET /updates/&lt;name&gt;: the file &lt;name&gt; of the updates folder, or 404.</summary>
+    Private Sub ServeUpdateFile(ByVal ctx As HttpListenerContext, ByVal name As String)
+        Console.WriteLine(">> " & DateTime.Now.ToString("HH:mm:ss") & " GET " & ctx.Request.RawUrl)
+
+        If name = "" OrElse name = "." OrElse name = ".." OrElse name.IndexOfAny(New Char() {"/"c, "\"c}) >= 0 OrElse _
+           name.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 OrElse Not File.Exists(Path.Combine(m_updatesFolder, name)) Then
+            ctx.Response.StatusCode = 404
+            Console.WriteLine("<< 404")
+            ctx.Response.OutputStream.Close()
+            Return
+        End If
+
+        Using input As FileStream = File.OpenRead(Path.Combine(m_updatesFolder, name))
+            ctx.Response.StatusCode = 200
+            ctx.Response.ContentType = "application/octet-stream"
+            ctx.Response.ContentLength64 = input.Length
+            Console.WriteLine("<< 200 " & input.Length & " bytes")
+            input.CopyTo(ctx.Response.OutputStream)
+        End Using
         ctx.Response.OutputStream.Close()
     End Sub
 

@@ -15,13 +15,77 @@
  * Semantics:
  *  - GetCurrentThreadId: the Linux thread id of the calling thread (gettid), the same id
  *    GetWindowThreadProcessId in user32.c reports for our own window.
+ *  - GlobalAddAtom, GlobalDeleteAtom: the global atom table, kept for this process only.
+ *    Mono marshals a CharSet.Auto string on Linux as ANSI, in UTF-8, and looks the entry point
+ *    up by its plain name first (then with "A"; never "W"), so GlobalAddAtom takes a UTF-8
+ *    char*. GlobalAddAtom returns a string atom in 0xC000..0xFFFF: the same atom for the same
+ *    string, compared without case (ASCII letters only; other characters compare exactly),
+ *    with a reference count raised by each call. It returns 0 for NULL, "" or a string longer
+ *    than 255 bytes, and when the table is full. "#1234" is an ordinary string here, not an
+ *    integer atom. GlobalDeleteAtom lowers the count and frees the atom at 0; it returns 0 on
+ *    success (also for any atom below 0xC000, an integer atom) and the atom itself when it is
+ *    not in the table. Atoms are 16-bit: only the low 16 bits of nAtom are read.
  */
 #define _GNU_SOURCE
+#include <pthread.h>
 #include <stdint.h>
+#include <stdlib.h>
+#include <string.h>
+#include <strings.h>
 #include <sys/syscall.h>
 #include <unistd.h>
 
 uint32_t GetCurrentThreadId(void)
 {
     return (uint32_t)syscall(SYS_gettid);
+}
+
+#define ATOM_FIRST 0xC000
+#define ATOM_COUNT 0x4000
+#define ATOM_MAX_LENGTH 255
+
+static struct { char *name; uint32_t refs; } atoms[ATOM_COUNT];
+static pthread_mutex_t atomLock = PTHREAD_MUTEX_INITIALIZER;
+
+intptr_t GlobalAddAtom(const char *lpString)
+{
+    int i, slot = -1;
+    intptr_t atom = 0;
+    if (lpString == NULL || lpString[0] == '\0' || strlen(lpString) > ATOM_MAX_LENGTH)
+        return 0;
+    pthread_mutex_lock(&atomLock);
+    for (i = 0; i < ATOM_COUNT; i++) {
+        if (atoms[i].name == NULL) {
+            if (slot < 0)
+                slot = i;
+        } else if (strcasecmp(atoms[i].name, lpString) == 0) {
+            atoms[i].refs++;
+            atom = ATOM_FIRST + i;
+            break;
+        }
+    }
+    if (atom == 0 && slot >= 0 && (atoms[slot].name = strdup(lpString)) != NULL) {
+        atoms[slot].refs = 1;
+        atom = ATOM_FIRST + slot;
+    }
+    pthread_mutex_unlock(&atomLock);
+    return atom;
+}
+
+intptr_t GlobalDeleteAtom(intptr_t nAtom)
+{
+    int i = (int)(nAtom & 0xFFFF) - ATOM_FIRST;
+    intptr_t result = nAtom & 0xFFFF;
+    if (i < 0)
+        return 0;
+    pthread_mutex_lock(&atomLock);
+    if (atoms[i].name != NULL) {
+        if (--atoms[i].refs == 0) {
+            free(atoms[i].name);
+            atoms[i].name = NULL;
+        }
+        result = 0;
+    }
+    pthread_mutex_unlock(&atomLock);
+    return result;
 }

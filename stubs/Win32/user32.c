@@ -17,8 +17,16 @@
  *    as GetCurrentThreadId in kernel32.c gives) and *lpdwProcessId = getpid().
  *    lpdwProcessId may be NULL; only 4 bytes are written to it.
  *  - AttachThreadInput: TRUE when both thread ids are non-zero, else FALSE.
+ *  - RegisterHotKey, UnregisterHotKey: a table of the hot keys registered in this process
+ *    (up to MAX_HOTKEYS). No key ever arrives: no WM_HOTKEY is sent. RegisterHotKey records
+ *    (hWnd, id, fsModifiers, vk) and returns TRUE; it returns FALSE, recording nothing, when
+ *    (hWnd, id) is already registered, or when the same key (vk with the same MOD_ALT,
+ *    MOD_CONTROL, MOD_SHIFT, MOD_WIN; MOD_NOREPEAT ignored) is already registered under any
+ *    (hWnd, id), as Windows refuses a key another hot key holds. hWnd 0 is one more handle.
+ *    UnregisterHotKey removes (hWnd, id): TRUE if it was there, else FALSE.
  */
 #define _GNU_SOURCE
+#include <pthread.h>
 #include <stdint.h>
 #include <sys/syscall.h>
 #include <sys/types.h>
@@ -55,4 +63,49 @@ int32_t AttachThreadInput(uint32_t idAttach, uint32_t idAttachTo, int32_t fAttac
 int32_t BringWindowToTop(intptr_t hWnd)
 {
     return hWnd != 0;
+}
+
+#define MAX_HOTKEYS 256
+#define MOD_NOREPEAT 0x4000
+
+static struct { intptr_t hWnd; int32_t id, mods, vk; } hotkeys[MAX_HOTKEYS];
+static int hotkeyCount;
+static pthread_mutex_t hotkeyLock = PTHREAD_MUTEX_INITIALIZER;
+
+int32_t RegisterHotKey(intptr_t hWnd, int32_t id, int32_t fsModifiers, int32_t vk)
+{
+    int i, ok;
+    fsModifiers &= ~MOD_NOREPEAT;
+    pthread_mutex_lock(&hotkeyLock);
+    ok = hotkeyCount < MAX_HOTKEYS;
+    for (i = 0; ok && i < hotkeyCount; i++) {
+        if (hotkeys[i].hWnd == hWnd && hotkeys[i].id == id)
+            ok = 0;
+        if (hotkeys[i].mods == fsModifiers && hotkeys[i].vk == vk)
+            ok = 0;
+    }
+    if (ok) {
+        hotkeys[hotkeyCount].hWnd = hWnd;
+        hotkeys[hotkeyCount].id = id;
+        hotkeys[hotkeyCount].mods = fsModifiers;
+        hotkeys[hotkeyCount].vk = vk;
+        hotkeyCount++;
+    }
+    pthread_mutex_unlock(&hotkeyLock);
+    return ok;
+}
+
+int32_t UnregisterHotKey(intptr_t hWnd, int32_t id)
+{
+    int i, found = 0;
+    pthread_mutex_lock(&hotkeyLock);
+    for (i = 0; i < hotkeyCount; i++) {
+        if (hotkeys[i].hWnd == hWnd && hotkeys[i].id == id) {
+            hotkeys[i] = hotkeys[--hotkeyCount];
+            found = 1;
+            break;
+        }
+    }
+    pthread_mutex_unlock(&hotkeyLock);
+    return found;
 }

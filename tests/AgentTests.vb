@@ -1,0 +1,191 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+Public Class AgentTests
+
+    ''' <summary>
+    ''' The agent as the start creates it, past the licence: a test may set main.mnkCertificato
+    ''' before New CBelleno. Its settings and macros go to a new folder.
+    ''' </summary>
+    Private Shared Function NewAgent(ByVal dir As String) As CBelleno
+        main.configMnk = New CConfig(Path.Combine(dir, "config.dat"))
+        CLocalizzazione.LoadLanguage("italian", False)
+        main.macroFilePath = dir & "\"
+        main.myCPin = Nothing
+        main.myToken = Nothing
+        main.mnkCertificato = New Belleno.Security.Certificato()
+        main.mnkIcon = New NotifyIcon()
+        Return New CBelleno(main.mnkIcon)
+    End Function
+
+    ''' <summary>
+    ''' Stops what the start started, without ending the process as CloseMe does.
+    ''' </summary>
+    Private Shared Sub StopAgent(ByVal agent As CBelleno)
+        GetType(CBelleno).GetMethod("SetStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(agent, New Object() {False})
+        CType(Member(agent, "m_timerLiveUpdate"), Timer).Stop()
+        agent.Dispose()
+        main.mnkIcon.Dispose()
+    End Sub
+
+    ' A private member of the agent (its WithEvents fields are properties).
+    Private Shared Function Member(ByVal agent As CBelleno, ByVal name As String) As Object
+        Return GetType(CBelleno).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(agent, Nothing)
+    End Function
+
+    Friend Shared Function MenuItem(ByVal agent As CBelleno, ByVal name As String) As MenuItem
+        Return CType(Member(agent, name), MenuItem)
+    End Function
+
+    Friend Shared Function RunningAgent() As CBelleno
+        For Each f As Form In Application.OpenForms
+            If TypeOf f Is CBelleno Then Return CType(f, CBelleno)
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return dir
+    End Function
+
+    Private Shared Function RunHarness(ByVal server As String, ByVal scenario As String) As Integer
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Belleno.Tests.exe") & """")
+        info.UseShellExecute = False
+        info.EnvironmentVariables("HARNESS_SERVER") = server
+        info.EnvironmentVariables("HARNESS_SCENARIO") = scenario
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p As Process = Process.Start(info)
+            Assert.True(p.WaitForExit(120000), "the agent did not end")
+            Return p.ExitCode
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub StartWithoutCertificateEndsOnTheActivationRefusal()
+        Using server As New StandInServer()
+            Assert.Equal(255, RunHarness(server.Address, "start"))
+            Assert.True(server.Received("Rilascia"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CloseEndsTheAgentWithExitCodeZero()
+        Using server As New StandInServer()
+            Assert.Equal(0, RunHarness(server.Address, "close"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartPastTheLicenceBuildsTheTrayAgent()
+        Dim dir As String = NewFolder()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                Assert.Equal("change", answer.Seen(0))
+                Assert.Equal("2468", main.myCPin.PIN)
+                Assert.True(Directory.Exists(dir & "\"))
+                Assert.NotNull(main.macros)
+                Assert.NotNull(main.urlHideList)
+                Assert.NotNull(main.ShellWindowsHandler)
+                Assert.True(MenuItem(agent, "m_mnuShow").Enabled)
+                Assert.Equal(main.frm_Agent_mnu_Disable, MenuItem(agent, "m_mnuDisable").Text)
+                Assert.Same(main.iconDefault, main.mnkIcon.Icon)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisableAndEnableSwitchTheAgent()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim agent As CBelleno = NewAgent(NewFolder())
+            Try
+                Dim disable As MenuItem = MenuItem(agent, "m_mnuDisable")
+                disable.PerformClick()
+                Assert.False(MenuItem(agent, "m_mnuShow").Enabled)
+                Assert.True(disable.Enabled)
+                Assert.Equal(main.frm_Agent_mnu_Enable, disable.Text)
+                Assert.Same(main.iconOff, main.mnkIcon.Icon)
+                Assert.True(main.myCPin.Reset)
+                disable.PerformClick()
+                Assert.True(MenuItem(agent, "m_mnuShow").Enabled)
+                Assert.Equal(main.frm_Agent_mnu_Disable, disable.Text)
+                Assert.Same(main.iconDefault, main.mnkIcon.Icon)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SetupSavesTheChangedSettings()
+        Dim dir As String = NewFolder()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            answer.CustomFor = GetType(frmSetup)
+            answer.Custom = Function(f As Form)
+                                If Not TypeOf f Is frmSetup Then Return False
+                                Dim setup As frmSetup = CType(f, frmSetup)
+                                setup.txtPin.Text = "15"
+                                setup.btnPin.PerformClick()
+                                setup.txtAMTimeout.Text = "2500"
+                                setup.btnActiveMonitor.PerformClick()
+                                setup.cmbLanguages.Text = "english"
+                                setup.btnClose.PerformClick()
+                                Return True
+                            End Function
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                MenuItem(agent, "m_mnuSetup").PerformClick()
+                Dim saved As New CConfig(Path.Combine(dir, "config.dat"))
+                Assert.Equal(15000, saved.PinTimeOut)
+                Assert.Equal(2500, saved.ActiveMonitorTimeOut)
+                Assert.Equal("english", saved.CurrentLanguage)
+                Assert.Equal(main.frm_Agent_mnu_Setup, MenuItem(agent, "m_mnuSetup").Text)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveUpdateFetchesTheNewerUpdate()
+        Dim config As String = Path.Combine(Application.StartupPath, "Belleno.exe.config")
+        Dim original As String = File.ReadAllText(config)
+        Dim uab As String = Path.Combine(Application.StartupPath, "UAB")
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            Using zip As New System.IO.Compression.ZipArchive(File.Create(Path.Combine(server.UpdatesFolder, "Mobile_2.2.zip")), System.IO.Compression.ZipArchiveMode.Create)
+                zip.CreateEntry("leggimi.txt")
+            End Using
+            File.WriteAllText(config, Text.RegularExpressions.Regex.Replace(original, "<value>https?://[^<]*</value>", "<value>" & server.Address & "</value>"))
+            answer.NewPin = "2468"
+            answer.Buttons.Enqueue("Yes")
+            answer.Buttons.Enqueue("Cancel")
+            main.strApplicationVersion = APPLICATION_VERSION
+            Dim agent As CBelleno = NewAgent(NewFolder())
+            Try
+                Dim fetched As String = Path.Combine(uab, "Mobile_2.2.zip")
+                Dim waited As Integer = 0
+                While answer.Buttons.Count > 0 AndAlso waited < 300
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(100)
+                    waited += 1
+                End While
+                Assert.True(server.Received("CheckUpdate"))
+                Assert.True(File.Exists(fetched))
+                Assert.Equal(0, answer.Buttons.Count)
+            Finally
+                StopAgent(agent)
+                File.WriteAllText(config, original)
+                If Directory.Exists(uab) Then Directory.Delete(uab, True)
+            End Try
+        End Using
+    End Sub
+
+End Class
