@@ -339,6 +339,7 @@ Partial Public Class CBelleno
 
             ' IDENTITA'
             '----------
+            myData = ""
             file = m_macroPath & "\identita.mdat"
             risEncrypt = DecFileInString(myData, file, mnkCertificato.EncryptedKey(oldPin))
             risEncrypt = EncStringInFile(myData, file, mnkCertificato.EncryptedKey(myCPin.PIN))

@@ -2,65 +2,6 @@
 ' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
 Imports System.Runtime.InteropServices
 
-#Region "Stage 6: main window, macro files"
-Public Class frmBelleno
-    Inherits System.Windows.Forms.Form
-    Public NodeToOpen As String
-    Public Sub New(ByVal agent As CBelleno, ByVal guida As Boolean, ByVal news As Boolean, ByVal intro As Boolean)
-    End Sub
-End Class
-
-Public Class TBMacroFile
-    Public Sub New(ByVal fileName As String, ByVal url As String, ByVal macroName As String, ByVal description As String, ByVal autoFill As Integer)
-    End Sub
-    Public Function FormsCount() As Object()
-        Throw New NotImplementedException()
-    End Function
-    Public Function Load() As System.Xml.XmlDocument
-        Throw New NotImplementedException()
-    End Function
-    Public Function esiste() As Boolean
-        Throw New NotImplementedException()
-    End Function
-    Public Sub SaveNew(ByVal data As DataTable, ByVal overwrite As Boolean)
-        Throw New NotImplementedException()
-    End Sub
-    Public Sub Update(ByVal data As DataTable, ByVal overwrite As Boolean)
-        Throw New NotImplementedException()
-    End Sub
-    Public Function Modify(ByVal currMacro As CMacro, ByVal newMacro As CMacro) As Integer
-        Throw New NotImplementedException()
-    End Function
-    Public Function checkVersionRegistered(ByVal postData As Object, ByVal formName As String) As Boolean
-        Throw New NotImplementedException()
-    End Function
-End Class
-
-Public Class CUrlHideList
-    Public Sub New(ByVal pathFile As String)
-    End Sub
-    Public Function ThereIsUrl(ByVal url As String) As Integer
-        Throw New NotImplementedException()
-    End Function
-End Class
-
-Public Class CUrlForceList
-    Public Sub New(ByVal pathFile As String)
-    End Sub
-    Public Function ThereIsUrl(ByVal url As String) As Integer
-        Throw New NotImplementedException()
-    End Function
-End Class
-
-Namespace Sistema
-    Partial Public Class Utility
-        Public Shared Function DecryptOldToolbarMacro(ByVal path As String) As String
-            Throw New NotImplementedException()
-        End Function
-    End Class
-End Namespace
-#End Region
-
 #Region "Stage 7: backup and restore"
 Public Class frmBackupRestore
     Inherits System.Windows.Forms.Form

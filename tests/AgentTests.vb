@@ -155,6 +155,42 @@ Public Class AgentTests
     End Sub
 
     <Fact>
+    Public Sub ChangingThePinReencryptsTheMacroFiles()
+        Dim dir As String = NewFolder()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                Dim oldKey As String = main.mnkCertificato.EncryptedKey("2468")
+                Belleno.Cryptography.Utility.EncStringInFile("<urls>hide</urls>", Path.Combine(dir, "Hidelist.dat"), oldKey)
+                Belleno.Cryptography.Utility.EncStringInFile("<urls>force</urls>", Path.Combine(dir, "Forcelist.dat"), oldKey)
+                Belleno.Cryptography.Utility.EncStringInFile("<sito/>", Path.Combine(dir, "sito.xml.mmnk"), oldKey)
+                Belleno.Cryptography.Utility.EncByteInFile(New Byte() {1, 2, 3}, Path.Combine(dir, "login.mrec"), oldKey)
+                answer.OldPin = "2468"
+                answer.NewPin = "1357"
+                MenuItem(agent, "m_mnuChangePin").PerformClick()
+                Dim newKey As String = main.mnkCertificato.EncryptedKey("1357")
+                Dim text As String = ""
+                Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInString(text, Path.Combine(dir, "Hidelist.dat"), newKey))
+                Assert.Equal("<urls>hide</urls>", text)
+                Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInString(text, Path.Combine(dir, "Forcelist.dat"), newKey))
+                Assert.Equal("<urls>force</urls>", text)
+                Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInString(text, Path.Combine(dir, "sito.xml.mmnk"), newKey))
+                Assert.Equal("<sito/>", text)
+                Dim bytes As Byte() = Nothing
+                Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInByte(bytes, Path.Combine(dir, "login.mrec"), newKey))
+                Assert.Equal(New Byte() {1, 2, 3}, bytes)
+                ' No identity was kept: none is made from another file's data.
+                text = ""
+                Belleno.Cryptography.Utility.DecFileInString(text, Path.Combine(dir, "identita.mdat"), newKey)
+                Assert.DoesNotContain("force", text)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LiveUpdateFetchesTheNewerUpdate()
         Dim config As String = Path.Combine(Application.StartupPath, "Belleno.exe.config")
         Dim original As String = File.ReadAllText(config)

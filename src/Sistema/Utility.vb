@@ -113,5 +113,33 @@ Public Class Utility
             Return False
         End Try
     End Function
+    Public Shared Function DecryptOldToolbarMacro(ByVal path As String) As String
+        ' Legge una macro della vecchia toolbar (file .mnk) e ne ritorna l'XML, da salvare come
+        ' .mmnk; "" se il file non si decifra o non è XML. Il file .mnk è cifrato per intero con il
+        ' Rijndael di Crypter (mySecurity.DecFile) e la chiave mnkCryptKey, che non dipende dal PIN:
+        ' per questo il ripristino da cartella lo passa così com'è, mentre quello dal server toglie
+        ' prima la cifratura col PIN aggiunta all'invio.
+        Dim tmpFile As String = ""
+        Try
+            If Not System.IO.File.Exists(path) Then Return ""
+            tmpFile = System.IO.Path.GetTempFileName()
+            If mySecurity.DecFile(main.mnkCryptKey, path, tmpFile, Crypter.CryptAlgorithms.Rijndael) <> 0 Then Return ""
+
+            Dim xmlDoc As New System.Xml.XmlDocument()
+            xmlDoc.Load(tmpFile)
+            If xmlDoc.DocumentElement Is Nothing Then Return ""
+            ' Senza dichiarazione xml, come gli altri file .mmnk
+            Return xmlDoc.DocumentElement.OuterXml
+        Catch ex As Exception
+            log.Error("#3# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
+            Return ""
+        Finally
+            Try
+                If tmpFile <> "" AndAlso System.IO.File.Exists(tmpFile) Then System.IO.File.Delete(tmpFile)
+            Catch ex As Exception
+                log.Error("#4# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
+            End Try
+        End Try
+    End Function
 End Class
 End Namespace
