@@ -2,64 +2,6 @@
 ' counts as done; each stage deletes the part it writes for real, and the last deletes the file.
 Imports System.Runtime.InteropServices
 
-#Region "Stage 7: backup and restore"
-Public Class frmBackupRestore
-    Inherits System.Windows.Forms.Form
-    Public Enum MODE
-        BACKUP
-        RESTORE
-    End Enum
-    Public Modalita As MODE
-    Public NumeroMacroDataBase As Integer
-    Public NumeroMacroBackup As Integer
-    Public DataUltimoBackup As Date
-    Public btnOk As Button
-    Public btnAnnulla As Button
-    Public pbBackupRestore As ProgressBar
-End Class
-
-Public Class frmChoiceMethod
-    Inherits System.Windows.Forms.Form
-    Public typeDestination As Integer
-End Class
-#End Region
-
-#Region "Stage 8: PFX import"
-Public Class frmInputPwd
-    Inherits System.Windows.Forms.Form
-    Public Password As String
-End Class
-#End Region
-
-#Region "Stage 9: help"
-Partial Public Class Help
-    Public Shared Sub ShowGuida(ByVal avvio As Boolean)
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Sub ShowNews()
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Sub ShowIntro()
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Sub ShowManual()
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Sub ShowSupport()
-        Throw New NotImplementedException()
-    End Sub
-    Public Shared Sub ShowInfo()
-        Throw New NotImplementedException()
-    End Sub
-End Class
-
-Public Class frmNewFeatures
-    Inherits System.Windows.Forms.Form
-    Public Sub New(ByVal title As String, ByVal body As String, ByVal footer As String, ByVal yesNo As Boolean)
-    End Sub
-End Class
-#End Region
-
 #Region "Stage 10: record and play, hot keys"
 
 
