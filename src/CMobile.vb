@@ -181,12 +181,16 @@ Public Class CMobile
             Dim nodoCert As XmlElement
             Dim nodoCerts As XmlElement
             Dim certsDocument As XmlDocument
-            ' Keeps the text after the last backslash, so "C:\x\firma.pfx" gives "firma.pfx". With
-            ' no backslash, LastIndexOf is -1 and the whole name is kept.
-            nomePFX = nomePFX.Substring(nomePFX.LastIndexOf("\") + 1, nomePFX.Length - nomePFX.LastIndexOf("\") - 1)
+            ' Keeps the text after the last backslash or slash, so "C:\x\firma.pfx" and the file
+            ' dialog's "/home/x/firma.pfx" give "firma.pfx". With neither, the whole name is kept.
+            nomePFX = nomePFX.Substring(nomePFX.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
             ' A name with no dot makes Substring throw. The handler below then catches it, and
             ' nothing is written.
             Dim nomeOcert As String = nomePFX.Substring(0, nomePFX.LastIndexOf(".")) + ".ocert"
+
+            ' The folder is made by InstallaCertificato at activation; a PFX imported without one
+            ' makes it here.
+            If Not Directory.Exists(path) Then Directory.CreateDirectory(path)
 
             Dim m = Utility.EncByteInFile(byteCert, path & nomeOcert, m_Pwd)
 

@@ -18,7 +18,7 @@ Public Class frmDialogRec
         Me.lblRecMessage.Text = main.frm_Dialog_Rec_lbl_StdMessage
         Me.btnAnnulla.Text = main.frm_dialog_rec_btn_Annulla
         Me.btnWizard.Text = main.frm_Dialog_Rec_btn_Wizard_1
-        Me.btnFine.Text = main.frm_Dialog_Rec_btn_Wizard_1
+        Me.btnFine.Text = main.frm_Dialog_Rec_btn_Wizard_2
     End Sub
 
 

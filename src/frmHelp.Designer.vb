@@ -30,7 +30,6 @@ Partial Class frmHelp
     Friend WithEvents LblCertificati As System.Windows.Forms.Label
     Friend WithEvents LblLofFile As System.Windows.Forms.Label
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmHelp))
         Me.cmdApriDEV = New System.Windows.Forms.Button()
         Me.cmdApriCERT = New System.Windows.Forms.Button()
         Me.cmdApriLOG = New System.Windows.Forms.Button()
@@ -61,7 +60,6 @@ Partial Class frmHelp
         'cmdApriLOG
         '
         Me.cmdApriLOG.BackColor = System.Drawing.SystemColors.Control
-        Me.cmdApriLOG.Image = CType(resources.GetObject("cmdApriLOG.Image"), System.Drawing.Image)
         Me.cmdApriLOG.Location = New System.Drawing.Point(342, 102)
         Me.cmdApriLOG.Name = "cmdApriLOG"
         Me.cmdApriLOG.Size = New System.Drawing.Size(72, 72)

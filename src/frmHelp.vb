@@ -71,8 +71,8 @@ Public Class frmHelp
         Me.cmdApriCERT.Image = CType(CImage.GetResource("certificate_" & px & "_" & theme), Image)
         Me.cmdApriDEV.Image = CType(CImage.GetResource("pen_drive_config_" & px & "_" & theme), Image)
         Dim imgInfo As Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
-        ' Only the log button checks the lookup. If there is no themed notepad icon, it keeps the
-        ' image set in the designer.
+        ' Only the log button checks the lookup. If there is no themed notepad icon, it stays
+        ' without an image.
         If imgInfo IsNot Nothing Then cmdApriLOG.Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
     End Sub
 
@@ -86,7 +86,7 @@ Public Class frmHelp
         Dim p As Process
         Dim psi As ProcessStartInfo
         Try
-            Dim logFileName As String = System.Windows.Forms.Application.StartupPath & "\Belleno-log.txt"
+            Dim logFileName As String = System.Windows.Forms.Application.StartupPath & "\Belleno.log"
             ' A missing log file is only logged, and the user gets no message.
             If System.IO.File.Exists(logFileName) Then
 

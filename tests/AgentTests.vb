@@ -4,53 +4,6 @@ Imports Xunit
 
 Public Class AgentTests
 
-    ''' <summary>
-    ''' The agent as the start creates it, past the licence: a test may set main.mnkCertificato
-    ''' before New CBelleno. Its settings and macros go to a new folder.
-    ''' </summary>
-    Private Shared Function NewAgent(ByVal dir As String) As CBelleno
-        main.configMnk = New CConfig(Path.Combine(dir, "config.dat"))
-        CLocalizzazione.LoadLanguage("italian", False)
-        main.macroFilePath = dir & "\"
-        main.myCPin = Nothing
-        main.myToken = Nothing
-        main.mnkCertificato = New Belleno.Security.Certificato()
-        main.mnkIcon = New NotifyIcon()
-        Return New CBelleno(main.mnkIcon)
-    End Function
-
-    ''' <summary>
-    ''' Stops what the start started, without ending the process as CloseMe does.
-    ''' </summary>
-    Private Shared Sub StopAgent(ByVal agent As CBelleno)
-        GetType(CBelleno).GetMethod("SetStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(agent, New Object() {False})
-        CType(Member(agent, "m_timerLiveUpdate"), Timer).Stop()
-        agent.Dispose()
-        main.mnkIcon.Dispose()
-    End Sub
-
-    ' A private member of the agent (its WithEvents fields are properties).
-    Private Shared Function Member(ByVal agent As CBelleno, ByVal name As String) As Object
-        Return GetType(CBelleno).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(agent, Nothing)
-    End Function
-
-    Friend Shared Function MenuItem(ByVal agent As CBelleno, ByVal name As String) As MenuItem
-        Return CType(Member(agent, name), MenuItem)
-    End Function
-
-    Friend Shared Function RunningAgent() As CBelleno
-        For Each f As Form In Application.OpenForms
-            If TypeOf f Is CBelleno Then Return CType(f, CBelleno)
-        Next
-        Return Nothing
-    End Function
-
-    Private Shared Function NewFolder() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
     Private Shared Function RunHarness(ByVal server As String, ByVal scenario As String) As Integer
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Application.StartupPath, "Belleno.Tests.exe") & """")
         info.UseShellExecute = False

@@ -26,7 +26,7 @@ Module Harness
             timer.Interval = 3000
             AddHandler timer.Tick, Sub()
                                        timer.Stop()
-                                       AgentTests.MenuItem(AgentTests.RunningAgent(), "m_mnuClose").PerformClick()
+                                       AgentHost.MenuItem(AgentHost.RunningAgent(), "m_mnuClose").PerformClick()
                                    End Sub
             timer.Start()
         End If

@@ -14,12 +14,6 @@ Public Class MainWindowTests
     ' GenericInfo.xml beside the program, with its own key).
     Private Const CHIAVE_ALBERO As String = "<ENCRYPTION_PASSWORD>"
 
-    Private Shared Function NewFolder() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
     ''' <summary>
     ''' The module state the window uses, in a new folder: settings, the tree, the macros (the
     ''' certificate is not found here, so the user's macro folder is main.macroFilePath itself).

@@ -17,12 +17,6 @@ Public Class SecurityTests
         "4FqTRTRYbmGudwouowyM6tOA6UMzDVft/3U5rr30D/iHYx3oJzF7+2CuWnHK6291zKr8j3oHxmXdRYL/6uS9lEgdlHb2BudfUytb" &
         "qJ5PrHt6"
 
-    Private Shared Function NewFolder() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
     <Fact>
     Public Sub CertificateOfAnotherIssuerIsRefused()
         Dim cert As Microsoft.Web.Services2.Security.X509.X509Certificate = _

@@ -6,12 +6,6 @@ Imports Belleno.Security
 
 Public Class TBMacroFileTests
 
-    Private Shared Function NewFolder() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
     ' The user's files are keyed by mnkCertificato.EncryptedKey(myCPin.PIN); a fresh CPin has the
     ' PIN it gets before any check, the same key for every file of the test.
     Private Shared Sub NewUser(ByVal dir As String)

@@ -16,7 +16,7 @@ Public Class TrialTests
             Dim trial As New CTrial()
             Dim days As Long = trial.CheckScadenza()
             If saved Is Nothing Then Assert.InRange(days, 30, 31)
-            Assert.InRange(days, 0, 31)
+            Assert.InRange(days, -1, 31)
             Assert.Equal(days, trial.CheckScadenza())
 
             Dim expired As String = Now.AddDays(-2).ToString

@@ -221,7 +221,9 @@ Namespace Security
 
             Try
 
-                Dim esitoImportazioneCertificato As Integer = BellenoUtility.ImportCertificate.ImportPerCertBlob(byteCert, byteCert.Length, pwd)
+                ' The library reads the password up to a NUL (it has no length for it), and a Char()
+                ' is passed without one: it is added here.
+                Dim esitoImportazioneCertificato As Integer = BellenoUtility.ImportCertificate.ImportPerCertBlob(byteCert, byteCert.Length, (New String(pwd) & ControlChars.NullChar).ToCharArray())
 
                 Return esitoImportazioneCertificato
 

@@ -1,5 +1,20 @@
 Imports System.Runtime.InteropServices
 Namespace Win32
+''' <summary>
+''' The journal hooks' record: EVENTMSG, the message a WH_JOURNALRECORD hook receives and a
+''' WH_JOURNALPLAYBACK hook hands back (Integer fields, as the 32-bit process these Declares are
+''' written for).
+''' </summary>
+Public Class Hook
+    Public Structure typEventMsg
+        Public message As Integer
+        Public paramL As Integer
+        Public paramH As Integer
+        Public time As Integer
+        Public hwnd As Integer
+    End Structure
+End Class
+
 Class Hooking
     Public Enum HookType
         ''' <summary>

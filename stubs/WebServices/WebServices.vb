@@ -1,8 +1,8 @@
 ' Stand-in for the maker's web services, which cannot be had here: the licence, activation and
 ' provisioning server (AutoEnroll of ws_certEnrollNew and wsEnroll, the provisioning Attivazione,
-' wsAttivazione) and the update server (wsUpdater.Updater).
+' wsAttivazione), the update server (wsUpdater.Updater) and the backup service (wsMacro.FileSyn).
 '
-'   mono WebServices.exe <port> <updatesFolder>
+'   mono WebServices.exe <port> <updatesFolder> [<backupsFolder>]
 '
 ' Listens on http://127.0.0.1:<port>/ (any path) and answers SOAP 1.1 document/literal, wrapped,
 ' in the shape the program's proxies read. The operation is found from the SOAPAction header, or
@@ -17,8 +17,17 @@
 ' <updatesFolder>: the newest file named <versionString>_<version>.<ext> (Office_2.2.zip,
 ' Office_Vista_2.2.zip, Trial_1.0.zip) whose version is newer than currentVersion, or "".
 '
-' Operations not listed in Answer (the backup service wsMacro.FileSyn among them) get a SOAP
-' fault. A new operation is one more Case in Answer.
+' The backup service keeps one backup per certificate serial number and e-mail (the arguments of
+' StartTransaction; both are "" without a certificate) in a folder of <backupsFolder>, by default
+' FileSyn beside <updatesFolder>: backup.xml with the date, the macros in the order they were
+' sent (their fields, their bytes and notes as sent, encrypted by the program) and the identity.
+' StartTransaction opens a transaction and gives its id; a backup is PutMacro/PutIdentita and
+' StopBackup, which replaces the kept backup; a restore is GetIdentita, GetMacro 1..n and
+' StopRestore. Transactions live until their Stop, in memory. A serial and e-mail never backed
+' up have an empty backup. Every serial counts as valid and as having bought the service, so the
+' codes for "not bought" and "serial not valid" are never answered.
+'
+' Operations not listed in Answer get a SOAP fault. A new operation is one more Case in Answer.
 '
 ' Besides SOAP, a plain HTTP GET of /updates/<name> answers the file <name> of <updatesFolder>
 ' (what MnkServices.exe get_update downloads), or 404 when there is no such file or the name
@@ -41,6 +50,7 @@ Module WebServices
     Private Const NS_PROVISIONING As String = "http://tempuri.org/ws_ProvisioningBelleno/Attivazione"
     Private Const NS_ATTIVAZIONE As String = "http://tempuri.org/belleno/Attivazione"
     Private Const NS_UPDATER As String = "http://tempuri.org/belleno/Updater"
+    Private Const NS_FILESYN As String = "http://tempuri.org/belleno/FileSyn"
 
     ' Element names of the two Enroll operations (ws_certEnrollNew and wsEnroll); the action is
     ' the namespace followed by the name.
@@ -57,20 +67,50 @@ Module WebServices
     Private Const ATTIVA_REFUSED As Integer = -1          ' anything but ResultAttiva.OK (0)
     Private Const EMAIL_CL_ERRORE As Integer = 0          ' Attivazione.EmailCL.Errore (2, CLNOTfound, is read as "sent")
 
+    ' Results of the backup service, as CBackupRestore reads them.
+    Private Const SYN_OK As Integer = 0
+    Private Const PUTMACRO_NO_TRANSACTION As Integer = -4 ' PutMacro: transaction not started (BackupServer -11)
+    Private Const PUTMACRO_NOT_STORED As Integer = -5     ' PutMacro: this macro not stored, the others go on
+    Private Const PUTIDENTITA_NO_TRANSACTION As Integer = -3
+    Private Const PUTIDENTITA_ERROR As Integer = -5
+    Private Const GET_NOT_FOUND As Integer = -1           ' GetIdentita/GetMacro: nothing there ("query failed")
+    Private Const GET_NO_TRANSACTION As Integer = -3      ' GetIdentita/GetMacro: id not valid (RestoreServer -13)
+    Private Const STOP_NO_TRANSACTION As Integer = 1      ' StopBackup/StopRestore: id not valid
+    Private Const STOP_COUNT_DIFFERS As Integer = 2       ' StopBackup: the count differs from the macros stored
+
     Private m_updatesFolder As String
+    Private m_backupsFolder As String
+
+    ''' <summary>One open transaction of the backup service.</summary>
+    Private Class Transazione
+        Public Serial As String
+        Public Email As String
+        ' What a backup has sent so far: macro elements and the identity (base64).
+        Public Macros As New List(Of XmlElement)
+        Public Identita As String
+        ' The kept backup a restore reads, loaded at its first read.
+        Public Letto As XmlDocument
+    End Class
+
+    Private ReadOnly m_transazioni As New Dictionary(Of String, Transazione)
 
     Sub Main(ByVal args() As String)
         Dim port As Integer
         If args.Length < 2 OrElse Not Integer.TryParse(args(0), port) Then
-            Console.Error.WriteLine("usage: mono WebServices.exe <port> <updatesFolder>")
+            Console.Error.WriteLine("usage: mono WebServices.exe <port> <updatesFolder> [<backupsFolder>]")
             Environment.Exit(2)
         End If
         m_updatesFolder = Path.GetFullPath(args(1))
+        If args.Length > 2 Then
+            m_backupsFolder = Path.GetFullPath(args(2))
+        Else
+            m_backupsFolder = Path.Combine(Path.GetDirectoryName(m_updatesFolder.TrimEnd(Path.DirectorySeparatorChar)), "FileSyn")
+        End If
 
         Dim listener As New HttpListener()
         listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
         listener.Start()
-        Console.WriteLine("WebServices listening on http://127.0.0.1:" & port & "/, updates folder " & m_updatesFolder)
+        Console.WriteLine("WebServices listening on http://127.0.0.1:" & port & "/, updates folder " & m_updatesFolder & ", backups folder " & m_backupsFolder)
 
         Do
             Dim ctx As HttpListenerContext = listener.GetContext()
@@ -103,6 +143,8 @@ Module WebServices
         Dim op As XmlElement = Nothing
         Try
             Dim doc As New XmlDocument()
+            ' Values are read as sent, blank ones included (the backup keeps macro fields).
+            doc.PreserveWhitespace = True
             doc.LoadXml(body)
             For Each n As XmlNode In doc.GetElementsByTagName("Body", "http://schemas.xmlsoap.org/soap/envelope/")
                 For Each child As XmlNode In n.ChildNodes
@@ -243,9 +285,238 @@ Module WebServices
             Case NS_UPDATER & "/CheckUpdate"
                 Return Reply(NS_UPDATER, "CheckUpdate", V("CheckUpdateResult", NewestUpdate(Arg(req, "versionString"), Arg(req, "currentVersion"))))
 
+            ' ---- Backup service: wsMacro.FileSyn ----
+            Case NS_FILESYN & "/StartTransaction"
+                Return StartTransaction(req)
+            Case NS_FILESYN & "/PutMacro"
+                Return Reply(NS_FILESYN, "PutMacro", V("PutMacroResult", PutMacro(req)))
+            Case NS_FILESYN & "/PutMacroWithNotes"
+                ' The proxy's PutMacro overload with notes.
+                Return Reply(NS_FILESYN, "PutMacroWithNotes", V("PutMacroWithNotesResult", PutMacro(req)))
+            Case NS_FILESYN & "/PutIdentita"
+                Return Reply(NS_FILESYN, "PutIdentita", V("PutIdentitaResult", PutIdentita(req)))
+            Case NS_FILESYN & "/StopBackup"
+                Return Reply(NS_FILESYN, "StopBackup", V("StopBackupResult", StopBackup(req)))
+            Case NS_FILESYN & "/GetIdentita"
+                Return GetIdentita(req)
+            Case NS_FILESYN & "/GetMacro"
+                Return GetMacro(req)
+            Case NS_FILESYN & "/StopRestore"
+                Dim id As String = Arg(req, "idTrans")
+                If Not m_transazioni.Remove(id) Then Return Reply(NS_FILESYN, "StopRestore", V("StopRestoreResult", STOP_NO_TRANSACTION))
+                Return Reply(NS_FILESYN, "StopRestore", V("StopRestoreResult", SYN_OK))
+            Case NS_FILESYN & "/RecuperoInfoBackup"
+                Return RecuperoInfoBackup(req)
+
             Case Else
                 Return Nothing
         End Select
+    End Function
+
+    ' ---- Backup service ----
+
+    ''' <summary>
+    ''' A new transaction for (serialNumber, email), answered True with its id; False when the
+    ''' request lacks either.
+    ''' </summary>
+    Private Function StartTransaction(ByVal req As XmlElement) As String
+        Dim serial As XmlElement = Child(req, "serialNumber")
+        Dim email As XmlElement = Child(req, "email")
+        If serial Is Nothing OrElse email Is Nothing Then
+            Return Reply(NS_FILESYN, "StartTransaction", V("StartTransactionResult", False), V("idTrans", ""))
+        End If
+        Dim t As New Transazione()
+        t.Serial = serial.InnerText
+        t.Email = email.InnerText
+        Dim id As String = Guid.NewGuid().ToString("N")
+        m_transazioni.Add(id, t)
+        Return Reply(NS_FILESYN, "StartTransaction", V("StartTransactionResult", True), V("idTrans", id))
+    End Function
+
+    ''' <summary>
+    ''' Adds the macro (campi, macro and, with notes, notes) to the transaction's backup and gives
+    ''' its position from 1.
+    ''' </summary>
+    Private Function PutMacro(ByVal req As XmlElement) As Integer
+        Dim t As Transazione = Nothing
+        If Not m_transazioni.TryGetValue(Arg(req, "idTrans"), t) Then Return PUTMACRO_NO_TRANSACTION
+        Dim campi As XmlElement = Child(req, "campi")
+        Dim bytes As String = Arg(req, "macro")
+        If campi Is Nothing OrElse bytes = "" OrElse Not IsBase64(bytes) Then Return PUTMACRO_NOT_STORED
+
+        Dim doc As New XmlDocument()
+        Dim macro As XmlElement = doc.CreateElement("macro")
+        Dim fields As XmlElement = doc.CreateElement("campi")
+        macro.AppendChild(fields)
+        ' Fields the proxy left out (Nothing strings) stay out.
+        For Each field As XmlNode In campi.ChildNodes
+            If field.NodeType = XmlNodeType.Element Then
+                fields.AppendChild(doc.CreateElement(field.LocalName)).InnerText = field.InnerText
+            End If
+        Next
+        macro.AppendChild(doc.CreateElement("file")).InnerText = bytes
+        Dim notes As String = Arg(req, "notes")
+        If notes <> "" AndAlso IsBase64(notes) Then macro.AppendChild(doc.CreateElement("notes")).InnerText = notes
+        t.Macros.Add(macro)
+        Return t.Macros.Count
+    End Function
+
+    Private Function PutIdentita(ByVal req As XmlElement) As Integer
+        Dim t As Transazione = Nothing
+        If Not m_transazioni.TryGetValue(Arg(req, "idTrans"), t) Then Return PUTIDENTITA_NO_TRANSACTION
+        Dim bytes As String = Arg(req, "identita")
+        If bytes = "" OrElse Not IsBase64(bytes) Then Return PUTIDENTITA_ERROR
+        t.Identita = bytes
+        Return SYN_OK
+    End Function
+
+    ''' <summary>
+    ''' Ends a backup: when numeroMacro is the number of macros stored in it, the transaction's
+    ''' macros and identity replace the kept backup, dated now.
+    ''' </summary>
+    Private Function StopBackup(ByVal req As XmlElement) As Integer
+        Dim id As String = Arg(req, "idTrans")
+        Dim t As Transazione = Nothing
+        If Not m_transazioni.TryGetValue(id, t) Then Return STOP_NO_TRANSACTION
+        m_transazioni.Remove(id)
+        Dim numero As Integer
+        If Not Integer.TryParse(Arg(req, "numeroMacro"), numero) OrElse numero <> t.Macros.Count Then Return STOP_COUNT_DIFFERS
+
+        ' Kept as sent: no indentation is added to the fields' text.
+        Dim doc As New XmlDocument()
+        doc.PreserveWhitespace = True
+        Dim root As XmlElement = doc.CreateElement("backup")
+        doc.AppendChild(root)
+        root.SetAttribute("serialNumber", t.Serial)
+        root.SetAttribute("email", t.Email)
+        root.SetAttribute("date", XmlConvert.ToString(DateTime.Now, XmlDateTimeSerializationMode.RoundtripKind))
+        For Each macro As XmlElement In t.Macros
+            root.AppendChild(doc.ImportNode(macro, True))
+        Next
+        If t.Identita IsNot Nothing Then root.AppendChild(doc.CreateElement("identita")).InnerText = t.Identita
+
+        Dim folder As String = BackupFolder(t.Serial, t.Email)
+        Directory.CreateDirectory(folder)
+        Dim file As String = Path.Combine(folder, "backup.xml")
+        doc.Save(file & ".new")
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        IO.File.Move(file & ".new", file)
+        Return SYN_OK
+    End Function
+
+    Private Function GetIdentita(ByVal req As XmlElement) As String
+        Dim t As Transazione = Nothing
+        If Not m_transazioni.TryGetValue(Arg(req, "idTrans"), t) Then Return Reply(NS_FILESYN, "GetIdentita", V("GetIdentitaResult", GET_NO_TRANSACTION))
+        Dim identita As XmlElement = Child(Letto(t).DocumentElement, "identita")
+        If identita Is Nothing Then Return Reply(NS_FILESYN, "GetIdentita", V("GetIdentitaResult", GET_NOT_FOUND))
+        Return Reply(NS_FILESYN, "GetIdentita", V("GetIdentitaResult", SYN_OK), V("identita", identita.InnerText))
+    End Function
+
+    ''' <summary>The macro at posizione (from 1) of the kept backup: campi, macro and notes.</summary>
+    Private Function GetMacro(ByVal req As XmlElement) As String
+        Dim t As Transazione = Nothing
+        If Not m_transazioni.TryGetValue(Arg(req, "idTrans"), t) Then Return Reply(NS_FILESYN, "GetMacro", V("GetMacroResult", GET_NO_TRANSACTION))
+        Dim macros As List(Of XmlElement) = Elements(Letto(t).DocumentElement, "macro")
+        Dim posizione As Integer
+        If Not Integer.TryParse(Arg(req, "posizione"), posizione) OrElse posizione < 1 OrElse posizione > macros.Count Then
+            Return Reply(NS_FILESYN, "GetMacro", V("GetMacroResult", GET_NOT_FOUND))
+        End If
+
+        Dim macro As XmlElement = macros(posizione - 1)
+        Dim fields As New StringBuilder()
+        For Each field As XmlElement In Elements(Child(macro, "campi"), Nothing)
+            fields.Append(V(XmlConvert.DecodeName(field.LocalName), field.InnerText))
+        Next
+        Dim notes As XmlElement = Child(macro, "notes")
+        Return Reply(NS_FILESYN, "GetMacro", V("GetMacroResult", SYN_OK), E("campi", fields.ToString()), _
+                     V("macro", Child(macro, "file").InnerText), If(notes Is Nothing, "", V("notes", notes.InnerText)))
+    End Function
+
+    ''' <summary>
+    ''' datiCertificato is (serial number, e-mail); infoBackup comes back as (number of macros
+    ''' kept, date of the backup), the date nil when there is none. False when datiCertificato
+    ''' lacks either.
+    ''' </summary>
+    Private Function RecuperoInfoBackup(ByVal req As XmlElement) As String
+        Dim dati As List(Of XmlElement) = Elements(Child(req, "datiCertificato"), Nothing)
+        If dati.Count < 2 Then
+            Return Reply(NS_FILESYN, "RecuperoInfoBackup", V("RecuperoInfoBackupResult", False), E("infoBackup"))
+        End If
+        Dim kept As XmlElement = Leggi(dati(0).InnerText, dati(1).InnerText).DocumentElement
+        Dim data As String = "<anyType xsi:nil=""true"" />"
+        If kept.HasAttribute("date") Then data = "<anyType xsi:type=""xsd:dateTime"">" & kept.GetAttribute("date") & "</anyType>"
+        Return Reply(NS_FILESYN, "RecuperoInfoBackup", V("RecuperoInfoBackupResult", True), _
+                     E("infoBackup", "<anyType xsi:type=""xsd:int"">" & XmlConvert.ToString(Elements(kept, "macro").Count) & "</anyType>", data))
+    End Function
+
+    ''' <summary>The kept backup the restore of t reads, loaded once.</summary>
+    Private Function Letto(ByVal t As Transazione) As XmlDocument
+        If t.Letto Is Nothing Then t.Letto = Leggi(t.Serial, t.Email)
+        Return t.Letto
+    End Function
+
+    ''' <summary>The kept backup of (serial, email), or an empty one.</summary>
+    Private Function Leggi(ByVal serial As String, ByVal email As String) As XmlDocument
+        Dim doc As New XmlDocument()
+        doc.PreserveWhitespace = True
+        Dim file As String = Path.Combine(BackupFolder(serial, email), "backup.xml")
+        If IO.File.Exists(file) Then
+            ' From a stream: Load(String) would read the name as a URI and undo its %XX.
+            Using input As FileStream = IO.File.OpenRead(file)
+                doc.Load(input)
+            End Using
+        Else
+            doc.AppendChild(doc.CreateElement("backup"))
+        End If
+        Return doc
+    End Function
+
+    ''' <summary>
+    ''' The folder of (serial, email) in the backups folder: both parts joined by "_", every
+    ''' character but letters, digits, ".", "@" and "-" written as %XX of its UTF-8 bytes, so two
+    ''' pairs never share a folder ("" and "" give "_").
+    ''' </summary>
+    Private Function BackupFolder(ByVal serial As String, ByVal email As String) As String
+        Return Path.Combine(m_backupsFolder, NomeSicuro(serial) & "_" & NomeSicuro(email))
+    End Function
+
+    Private Function NomeSicuro(ByVal s As String) As String
+        Dim sb As New StringBuilder()
+        For Each b As Byte In Encoding.UTF8.GetBytes(s)
+            Dim c As Char = ChrW(b)
+            If (c >= "a"c AndAlso c <= "z"c) OrElse (c >= "A"c AndAlso c <= "Z"c) OrElse (c >= "0"c AndAlso c <= "9"c) OrElse c = "."c OrElse c = "@"c OrElse c = "-"c Then
+                sb.Append(c)
+            Else
+                sb.Append("%"c).Append(b.ToString("X2"))
+            End If
+        Next
+        Return sb.ToString()
+    End Function
+
+    Private Function IsBase64(ByVal s As String) As Boolean
+        Try
+            Convert.FromBase64String(s)
+            Return True
+        Catch ex As FormatException
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>The first child element with this local name, or Nothing.</summary>
+    Private Function Child(ByVal parent As XmlElement, ByVal name As String) As XmlElement
+        Dim found As List(Of XmlElement) = Elements(parent, name)
+        If found.Count = 0 Then Return Nothing
+        Return found(0)
+    End Function
+
+    ''' <summary>The child elements with this local name (all of them for Nothing).</summary>
+    Private Function Elements(ByVal parent As XmlElement, ByVal name As String) As List(Of XmlElement)
+        Dim found As New List(Of XmlElement)
+        If parent Is Nothing Then Return found
+        For Each n As XmlNode In parent.ChildNodes
+            If n.NodeType = XmlNodeType.Element AndAlso (name Is Nothing OrElse XmlConvert.DecodeName(n.LocalName) = name) Then found.Add(CType(n, XmlElement))
+        Next
+        Return found
     End Function
 
     ''' <summary>A refused RegistazioneResult: result not OK, no user, IDClienteSQL 0.</summary>

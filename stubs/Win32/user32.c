@@ -24,6 +24,10 @@
  *    MOD_CONTROL, MOD_SHIFT, MOD_WIN; MOD_NOREPEAT ignored) is already registered under any
  *    (hWnd, id), as Windows refuses a key another hot key holds. hWnd 0 is one more handle.
  *    UnregisterHotKey removes (hWnd, id): TRUE if it was there, else FALSE.
+ *  - SetWindowsHookEx: a new non-zero handle for a non-NULL hook procedure (0 for NULL); the
+ *    procedure is never called, as no input arrives. UnhookWindowsHookEx: TRUE for a non-zero
+ *    handle. CallNextHookEx: 0 (there is no other hook).
+ *  - EnumWindows: TRUE without calling back: there is no other window.
  */
 #define _GNU_SOURCE
 #include <pthread.h>
@@ -108,4 +112,31 @@ int32_t UnregisterHotKey(intptr_t hWnd, int32_t id)
     }
     pthread_mutex_unlock(&hotkeyLock);
     return found;
+}
+
+static intptr_t lastHook;
+
+intptr_t SetWindowsHookEx(int32_t idHook, void *lpfn, intptr_t hmod, uint32_t dwThreadId)
+{
+    (void)idHook; (void)hmod; (void)dwThreadId;
+    if (!lpfn)
+        return 0;
+    return __sync_add_and_fetch(&lastHook, 1);
+}
+
+int32_t UnhookWindowsHookEx(intptr_t hhk)
+{
+    return hhk != 0;
+}
+
+int32_t CallNextHookEx(intptr_t hhk, int32_t nCode, int32_t wParam, int32_t lParam)
+{
+    (void)hhk; (void)nCode; (void)wParam; (void)lParam;
+    return 0;
+}
+
+int32_t EnumWindows(void *lpEnumFunc, intptr_t lParam)
+{
+    (void)lpEnumFunc; (void)lParam;
+    return 1;
 }
