@@ -186,7 +186,8 @@ Public Class AutoFiller
 
 		For Each EntryNode In inputs
 
-			InType = EntryNode.Attributes.Item("type").InnerText
+			' ItemOf is the attribute by name; Item(...) is XmlNamedNodeMap's Item(index).
+			InType = EntryNode.Attributes.ItemOf("type").InnerText
 
 			'come DOMmy, cerchiamo tipo 'select' che contengono tutte le option simili:
 
@@ -208,11 +209,11 @@ Public Class AutoFiller
 
 					If el.tagName.ToLower = "input" Then
 
-						EntryName = EntryNode.Attributes.Item("name").InnerText
+						EntryName = EntryNode.Attributes.ItemOf("name").InnerText
 
 						Select Case InType
 						Case "checkbox"
-							If el.getAttribute("NAME", 0) = EntryNode.Attributes.Item("name").InnerText Then
+							If el.getAttribute("NAME", 0) = EntryNode.Attributes.ItemOf("name").InnerText Then
 								' The XML text must convert to Boolean. Any other text throws,
 								' and FillFormSelected then logs it and returns False.
 								el.setAttribute("checked", CType(EntryNode.InnerText, Boolean))
@@ -220,9 +221,9 @@ Public Class AutoFiller
 
 
 						Case "radio"
-							If el.getAttribute("NAME", 0) = EntryNode.Attributes.Item("name").InnerText Then
+							If el.getAttribute("NAME", 0) = EntryNode.Attributes.ItemOf("name").InnerText Then
 								For Each thisTag In EntryNode.ChildNodes
-									If el.getAttribute("value", 0) = thisTag.Attributes.Item("value").InnerText Then
+									If el.getAttribute("value", 0) = thisTag.Attributes.ItemOf("value").InnerText Then
 										el.setAttribute("checked", CType(thisTag.InnerText, Boolean))
 									End If
 								Next
@@ -233,7 +234,7 @@ Public Class AutoFiller
 						Case "hidden"
 						Case "password"
 							If forced = 0 Then
-								If el.getAttribute("NAME", 0) = EntryNode.Attributes.Item("name").InnerText Then
+								If el.getAttribute("NAME", 0) = EntryNode.Attributes.ItemOf("name").InnerText Then
 									el.setAttribute("value", EntryNode.InnerText)
 									result = 0
 								End If
@@ -250,7 +251,7 @@ Public Class AutoFiller
 						Case "text"
 							If forced = 0 Then
 								'Here's the code handling text inputs
-								If el.getAttribute("NAME", 0) = EntryNode.Attributes.Item("name").InnerText Then
+								If el.getAttribute("NAME", 0) = EntryNode.Attributes.ItemOf("name").InnerText Then
 									el.setAttribute("value", EntryNode.InnerText)
 								End If
 							Else
@@ -269,7 +270,7 @@ Public Class AutoFiller
 
 					ElseIf el.tagName.ToLower = "select" Then
 
-						If el.getAttribute("NAME", 0) = EntryNode.Attributes.Item("name").InnerText Then
+						If el.getAttribute("NAME", 0) = EntryNode.Attributes.ItemOf("name").InnerText Then
 							'tipo : <select name="choice"  multiple> <option value="1">
 
 							'in realta', quando siamo nell'ambito del tag select, entrynode e' il generico tag "choice" che contiene tag "option".
@@ -287,7 +288,7 @@ Public Class AutoFiller
 									' Options without a value in the page or without
 									' attributes in the XML are skipped.
 									If (Not IsNothing(el2.getAttribute("value", 0))) And thisOpt.Attributes.Count > 0 Then
-										If el2.getAttribute("value", 0) = thisOpt.Attributes.Item("value").InnerText Then
+										If el2.getAttribute("value", 0) = thisOpt.Attributes.ItemOf("value").InnerText Then
 											el2.setAttribute("selected", CType(thisOpt.InnerText, Boolean))
 										End If
 									End If

@@ -543,11 +543,10 @@ Public Shared Function ObjectFromLresult( _
                 Dim webbro As Object = Nothing
                 Dim ifWebBrow As IntPtr = IntPtr.Zero
 
-                'ho dovuto convertire l'oggetto webbrowser in un intPtr per poterlo memorizzare nella mappa.Questo elimina per
-                'primo il setting dei valori della mappa, inoltre gasa la rifusione
-                ifWebBrow = System.Runtime.InteropServices.Marshal.GetIDispatchForObject(mappa.Item(i))
-                webbro = System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(ifWebBrow, _
-                    GetType(SHDocVw.IWebBrowser2))
+                ' The browser object is used as it is: the round trip through its IDispatch pointer
+                ' (GetIDispatchForObject + GetTypedObjectForIUnknown) gives the same object on Windows and
+                ' overflows the stack under Mono.
+                webbro = mappa.Item(i)
 
                 Dim doc As mshtml.HTMLDocument = CType(CType(webbro, SHDocVw.IWebBrowser2).Document, _
                     mshtml.HTMLDocument)
@@ -798,11 +797,10 @@ Public Shared Function ObjectFromLresult( _
             Dim webbro As Object = Nothing
             Dim ifWebBrow As IntPtr = IntPtr.Zero
 
-            'ho dovuto convertire l'oggetto webbrowser in un intPtr per poterlo memorizzare nella mappa.Questo elimina per
-            'primo il setting dei valori della mappa, inoltre gasa la rifusione
-            ifWebBrow = System.Runtime.InteropServices.Marshal.GetIDispatchForObject(mappa.Item(i))
-            webbro = System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(ifWebBrow, _
-                GetType(SHDocVw.IWebBrowser2))
+            ' The browser object is used as it is: the round trip through its IDispatch pointer
+            ' (GetIDispatchForObject + GetTypedObjectForIUnknown) gives the same object on Windows and
+            ' overflows the stack under Mono.
+            webbro = mappa.Item(i)
 
             Dim doc As mshtml.HTMLDocument = CType(CType(webbro, SHDocVw.IWebBrowser2).Document, mshtml.HTMLDocument)
             ' The comparison ignores case and must match the whole document URL, query string

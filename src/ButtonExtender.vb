@@ -21,6 +21,14 @@ Partial Public Class ButtonExtender
     End Sub
 
     ''' <summary>
+    ''' Keeps where the button was pressed: the offset from the cursor to the button's corner,
+    ''' which btnMouseMove keeps while dragging.
+    ''' </summary>
+    Private Sub btnMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me.m_mouseOffset = New System.Drawing.Point(-e.X, -e.Y)
+    End Sub
+
+    ''' <summary>
     ''' While the left button is held, the parent is placed so the button keeps the same offset from
     ''' the cursor. That position is also saved to main.configMnk.
     ''' </summary>

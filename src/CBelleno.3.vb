@@ -656,7 +656,7 @@ Partial Public Class CBelleno
             m_mnuInfo.Text = frm_Agent_mnu_Info
             m_mnuSupport.Text = frm_Agent_mnu_Support
             m_mnuGuida.Text = frm_Agent_mnu_Guida
-            m_mnuInstallToolbar.Text = frm_Agent_InstallToolbar
+            m_mnuInstallToolbar.Text = If(configMnk.WantTB, frm_Agent_UninstallToolbar, frm_Agent_InstallToolbar)
             m_mnuDisable.Text = frm_Agent_mnu_Disable
             m_mnuClose.Text = frm_Agent_mnu_close
 

@@ -209,6 +209,7 @@ Partial Public Class CBelleno
             ' old-macro check below throws.
             configMnk.WantTB = True
             configMnk.SaveCryptoXML()
+            If ShellWindowsHandler Is Nothing Then ShellWindowsHandler = New ShellWindowsListener()
 
             ' Setto e visualizzo la voce di menu
             ShowTrayInfo(strProductName, frm_Agent_ToolbarInstalled)

@@ -24,7 +24,6 @@ Partial Class frmController
     'Non modificarla nell'editor del codice.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmController))
         Me.ContextMenu1 = New System.Windows.Forms.ContextMenu
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.menuExt = New Belleno.MenuExtender.MenuExtender(Me.components)
@@ -47,7 +46,6 @@ Partial Class frmController
         Me.CausesValidation = False
         Me.ClientSize = New System.Drawing.Size(120, 48)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
-        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmController"

@@ -252,8 +252,8 @@ Partial Public Class frmController
                 Dim win As New IntPtr
                 Dim obj
                 win = IntPtr.Zero
-                win = System.Runtime.InteropServices.Marshal.GetIDispatchForObject(Me.MappaPtr(j))
-                obj = System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(win, GetType(IWebBrowser2))
+                ' Used as it is: the round trip through IDispatch overflows the stack under Mono.
+                obj = Me.MappaPtr(j)
                 doc = CType(obj, IWebBrowser2).Document
                 Dim parser As New HTMLParser(CType(doc, HTMLDocumentClass))
                 parser.parseDocument()
@@ -307,8 +307,8 @@ Partial Public Class frmController
                 Dim win As New IntPtr
                 Dim obj
                 win = IntPtr.Zero
-                win = System.Runtime.InteropServices.Marshal.GetIDispatchForObject(Me.MappaPtr(i))
-                obj = System.Runtime.InteropServices.Marshal.GetTypedObjectForIUnknown(win, GetType(IWebBrowser2))
+                ' Used as it is: the round trip through IDispatch overflows the stack under Mono.
+                obj = Me.MappaPtr(i)
                 Dim doc As HTMLDocument
                 doc = CType(obj, IWebBrowser2).Document
 
