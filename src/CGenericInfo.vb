@@ -16,12 +16,13 @@ Public Class CGenericInfo
                 Dim xDoc As New XmlDocument()
                 xDoc.Load(Application.StartupPath & "\GenericInfo" & ".xml")
 
-                Dim key As Integer = Utility.EncStringInFile(xDoc.InnerXml, main.GENERIC_INFO_XML, "!HyperBelleno()")
+                Dim key As Integer = Utility.EncStringInFile(xDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
                 If key.Equals(0) Then
                     File.Move(Application.StartupPath & "\GenericInfo" & ".xml", Application.StartupPath & "\BkpGenericInfo")
                 End If
 
             End If
+            If Not File.Exists(m_GenericInfoFile) Then CreateCryptoGenericInfo()
         Catch ex As Exception
             log.Error("#1# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
         End Try
@@ -37,8 +38,21 @@ Public Class CGenericInfo
         Dim root As XmlNode = doc.CreateNode(XmlNodeType.Element, "items", "")
 
         Dim message As XmlNode = doc.CreateNode(XmlNodeType.Element, "Belleno", "")
+        ' L'albero che legge MdlXmlManage: le cartelle sotto Database-Accessi, le macro sotto Belleno.
+        Dim accessi As XmlElement = doc.CreateElement("Database-Accessi")
+        For Each nodo As XmlElement In New XmlElement() {accessi, CType(message, XmlElement)}
+            nodo.SetAttribute("descr", nodo.Name.Replace("-", " "))
+            nodo.SetAttribute("lng", nodo.Name)
+            nodo.SetAttribute("img", If(nodo Is accessi, "database", "macro"))
+            nodo.SetAttribute("editable", "False")
+            nodo.SetAttribute("type", "cartella")
+            nodo.SetAttribute("isexpanded", "True")
+        Next
+        doc.AppendChild(root)
+        root.AppendChild(accessi)
+        accessi.AppendChild(message)
 
-        If Utility.EncStringInFile(doc.InnerXml, main.GENERIC_INFO_XML, "!HyperBelleno()").Equals(0) Then
+        If Utility.EncStringInFile(doc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
             create = True
         End If
 
