@@ -66,23 +66,18 @@ Public Class HTMLParser
         Dim tag As String = el.tagName.ToLower
         If tag <> "input" AndAlso tag <> "select" AndAlso tag <> "textarea" Then Exit Sub
 
-        Dim nome As String = Testo(el.getAttribute("name", 0))
-        Dim tipo As String = Testo(el.getAttribute("type", 0)).ToLower
+        Dim nome As String = TBUtility.Testo(el.getAttribute("name", 0))
+        Dim tipo As String = TBUtility.Testo(el.getAttribute("type", 0)).ToLower
         ' Unnamed fields are not posted; an unnamed submit button is kept, for AutoSubmitEnable
         If nome = "" AndAlso tipo <> "submit" AndAlso tipo <> "image" Then Exit Sub
 
         Select Case tipo
             Case "checkbox", "radio"
-                dt.Rows.Add(nome, tipo, CBool(el.getAttribute("checked", 0)).ToString, Testo(el.getAttribute("value", 0)))
+                dt.Rows.Add(nome, tipo, CBool(el.getAttribute("checked", 0)).ToString, TBUtility.Testo(el.getAttribute("value", 0)))
             Case "button", "reset", "file"
             Case Else
-                dt.Rows.Add(nome, tipo, Testo(el.getAttribute("value", 0)), "")
+                dt.Rows.Add(nome, tipo, TBUtility.Testo(el.getAttribute("value", 0)), "")
         End Select
     End Sub
-
-    Private Shared Function Testo(ByVal o As Object) As String
-        If o Is Nothing OrElse IsDBNull(o) Then Return ""
-        Return o.ToString
-    End Function
 
 End Class

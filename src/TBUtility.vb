@@ -150,7 +150,7 @@ Public Class TBUtility
         End Try
     End Sub
 
-    Private Shared Function Testo(ByVal o As Object) As String
+    Friend Shared Function Testo(ByVal o As Object) As String
         If o Is Nothing OrElse IsDBNull(o) Then Return ""
         Return o.ToString
     End Function

@@ -574,7 +574,7 @@ Partial Public Class frmBelleno
         Next
     End Sub
 
-    Private Shared Function CercaNodo(ByVal nodi As TreeNodeCollection, ByVal testo As String) As TreeNode
+    Friend Shared Function CercaNodo(ByVal nodi As TreeNodeCollection, ByVal testo As String) As TreeNode
         For Each tn As TreeNode In nodi
             If tn.Text = testo Then Return tn
             Dim trovato As TreeNode = CercaNodo(tn.Nodes, testo)

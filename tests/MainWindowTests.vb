@@ -32,15 +32,6 @@ Public Class MainWindowTests
         Return xml
     End Function
 
-    Private Shared Function Nodo(ByVal nodi As TreeNodeCollection, ByVal testo As String) As TreeNode
-        For Each tn As TreeNode In nodi
-            If tn.Text = testo Then Return tn
-            Dim trovato As TreeNode = Nodo(tn.Nodes, testo)
-            If trovato IsNot Nothing Then Return trovato
-        Next
-        Return Nothing
-    End Function
-
     <Fact>
     Public Sub FoldersAreAddedRenamedAndDeletedInGenericInfo()
         Prepara()
@@ -85,7 +76,7 @@ Public Class MainWindowTests
             Using answer As New DialogAnswerer(), frm As New frmBelleno(Nothing, False, False, False)
                 frm.NodeToOpen = "Belleno"
                 frm.Show()
-                frm.tvAccessi.SelectedNode = Nodo(frm.tvAccessi.Nodes, "Posta")
+                frm.tvAccessi.SelectedNode = frmBelleno.CercaNodo(frm.tvAccessi.Nodes, "Posta")
                 Assert.Equal("Posta", frm.txtNomeMacro.Text)
 
                 answer.CustomFor = GetType(frmEditMacro)
@@ -105,7 +96,7 @@ Public Class MainWindowTests
                 frm.EliminaSelezionato()
                 Assert.Equal(0, New CMacroCollection(dir & "\macro.dat", "").NumeroMacro)
                 Assert.False(File.Exists(Path.Combine(programma, "posta.mrec")))
-                Assert.Null(Nodo(frm.tvAccessi.Nodes, "Posta di casa"))
+                Assert.Null(frmBelleno.CercaNodo(frm.tvAccessi.Nodes, "Posta di casa"))
             End Using
         Finally
             File.Delete(Path.Combine(programma, "posta.mrec"))
