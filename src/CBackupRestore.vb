@@ -1142,7 +1142,7 @@ Public Class CBackupRestore
                         If Not System.IO.Directory.Exists(Me.m_pathBackupRestore) Then System.IO.Directory.CreateDirectory(Me.m_pathBackupRestore)
                         ' Or evaluates both sides, so GetFiles runs even when the name does not
                         ' match. A missing folder therefore throws and gives -1.
-                        If Not pathOp.Substring(pathOp.LastIndexOf("\") + 1).Equals(DIR_BACKUP) Or _
+                        If Not New System.IO.DirectoryInfo(pathOp).Name.Equals(DIR_BACKUP) Or _
                             System.IO.Directory.GetFiles(pathOp).Length < 2 Then
                             res.iEsito = -4
                         Else

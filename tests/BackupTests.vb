@@ -181,7 +181,7 @@ Public Class BackupTests
                 Assert.Equal(IDENTITA, text)
 
                 LoseMacros(dir)
-                Steps(answer, Choose(True), PickFolder(target & "\Backup Belleno"), Confirm(seen))
+                Steps(answer, Choose(True), PickFolder(saved), Confirm(seen))
                 MenuItem(agent, "m_mnuRestore").PerformClick()
 
                 ' A folder has no server counts to show.
