@@ -25,6 +25,10 @@
  *    integer atom. GlobalDeleteAtom lowers the count and frees the atom at 0; it returns 0 on
  *    success (also for any atom below 0xC000, an integer atom) and the atom itself when it is
  *    not in the table. Atoms are 16-bit: only the low 16 bits of nAtom are read.
+ *  - QueryPerformanceCounter, QueryPerformanceFrequency: the monotonic clock
+ *    (CLOCK_MONOTONIC) in nanoseconds, and its ticks per second (1000000000), written as
+ *    64-bit values through the pointer; both return TRUE (1), or FALSE (0) when the clock
+ *    cannot be read.
  */
 #define _GNU_SOURCE
 #include <pthread.h>
@@ -33,6 +37,7 @@
 #include <string.h>
 #include <strings.h>
 #include <sys/syscall.h>
+#include <time.h>
 #include <unistd.h>
 
 uint32_t GetCurrentThreadId(void)
@@ -88,4 +93,19 @@ intptr_t GlobalDeleteAtom(intptr_t nAtom)
     }
     pthread_mutex_unlock(&atomLock);
     return result;
+}
+
+int32_t QueryPerformanceCounter(int64_t *lpPerformanceCount)
+{
+    struct timespec now;
+    if (clock_gettime(CLOCK_MONOTONIC, &now) != 0)
+        return 0;
+    *lpPerformanceCount = (int64_t)now.tv_sec * 1000000000 + now.tv_nsec;
+    return 1;
+}
+
+int32_t QueryPerformanceFrequency(int64_t *lpFrequency)
+{
+    *lpFrequency = 1000000000;
+    return 1;
 }
