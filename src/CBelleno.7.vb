@@ -85,6 +85,7 @@ Partial Public Class CBelleno
 
             StartUp.CompleteUpdate()
             log.Info("Avvio completato - versione: " & main.mnkCertificato.VersioneBelleno.ToString)
+            If Not main.frmSplash Is Nothing Then main.frmSplash.Hide()
             Return True
         Catch ex As Exception
             log.Error("#91# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
