@@ -18,6 +18,31 @@ Public Class WindowsLogonTests
         Return If(ptr = IntPtr.Zero, Nothing, Marshal.PtrToStringAnsi(ptr))
     End Function
 
+    ''' <summary>
+    ''' Opens the tray's user management (the PIN answered), runs act on the window, then OK; the
+    ''' texts of the message boxes shown, and of an exception in act, go to messages.
+    ''' </summary>
+    Private Shared Sub Manage(ByVal agent As CBelleno, ByVal answer As DialogAnswerer, ByVal messages As List(Of String), ByVal act As Action(Of frmGinaManager))
+        Dim started As Boolean = False
+        answer.CustomFor = GetType(frmGinaManager)
+        answer.Custom = Function(f As Form)
+                            If f.GetType().Name = "MessageBoxForm" Then messages.Add(MessageText(f))
+                            If Not TypeOf f Is frmGinaManager OrElse started Then Return False
+                            started = True
+                            Dim g As frmGinaManager = CType(f, frmGinaManager)
+                            f.BeginInvoke(New Action(Sub()
+                                                         Try
+                                                             act(g)
+                                                         Catch ex As Exception
+                                                             messages.Add(ex.Message)
+                                                         End Try
+                                                         g.btnOk.PerformClick()
+                                                     End Sub))
+                            Return True
+                        End Function
+        MenuItem(agent, "m_mnuWLManagement").PerformClick()
+    End Sub
+
     <Fact>
     Public Sub ManagementAddsChangesAndDeletesTheTokenUser()
         Dim token As String = Path.Combine(NewFolder(), "token")
@@ -30,57 +55,35 @@ Public Class WindowsLogonTests
                 Dim messages As New List(Of String)
                 Dim records As New List(Of String)
                 Dim listed As New List(Of String)
-                Dim started As Boolean = False
                 answer.Pin = "2468"
-                answer.CustomFor = GetType(frmGinaManager)
-                answer.Custom = Function(f As Form)
-                                    If f.GetType().Name = "MessageBoxForm" Then messages.Add(MessageText(f))
-                                    If Not TypeOf f Is frmGinaManager OrElse started Then Return False
-                                    started = True
-                                    Dim g As frmGinaManager = CType(f, frmGinaManager)
-                                    f.BeginInvoke(New Action(
-                                        Sub()
-                                            ' A field left empty, then the user added.
-                                            g.txtUser.Text = "mario" : g.txtPwd.Text = "pw1" : g.txtConfirm.Text = "pw1"
-                                            g.btnSave.PerformClick()
-                                            g.txtDomain.Text = "ufficio"
-                                            g.btnSave.PerformClick()
-                                            records.Add(TokenRecord("2468"))
-                                            ' A second user: the token holds one.
-                                            g.btnNew.PerformClick()
-                                            g.txtUser.Text = "luigi" : g.txtPwd.Text = "x" : g.txtConfirm.Text = "x" : g.txtDomain.Text = "casa"
-                                            g.btnSave.PerformClick()
-                                            ' The listed user's password changed.
-                                            g.lvUsers.Items(0).Selected = True
-                                            listed.Add(g.txtUser.Text & "@" & g.txtDomain.Text)
-                                            g.txtPwd.Text = "pw2" : g.txtConfirm.Text = "pw2"
-                                            g.btnSave.PerformClick()
-                                            records.Add(TokenRecord("2468"))
-                                            g.btnOk.PerformClick()
-                                        End Sub))
-                                    Return True
-                                End Function
-                Dim manage As MenuItem = MenuItem(agent, "m_mnuWLManagement")
-                manage.PerformClick()
+                Manage(agent, answer, messages,
+                    Sub(g)
+                        ' A field left empty, then the user added.
+                        g.txtUser.Text = "mario" : g.txtPwd.Text = "pw1" : g.txtConfirm.Text = "pw1"
+                        g.btnSave.PerformClick()
+                        g.txtDomain.Text = "ufficio"
+                        g.btnSave.PerformClick()
+                        records.Add(TokenRecord("2468"))
+                        ' A second user: the token holds one.
+                        g.btnNew.PerformClick()
+                        g.txtUser.Text = "luigi" : g.txtPwd.Text = "x" : g.txtConfirm.Text = "x" : g.txtDomain.Text = "casa"
+                        g.btnSave.PerformClick()
+                        ' The listed user's password changed.
+                        g.lvUsers.Items(0).Selected = True
+                        listed.Add(g.txtUser.Text & "@" & g.txtDomain.Text)
+                        g.txtPwd.Text = "pw2" : g.txtConfirm.Text = "pw2"
+                        g.btnSave.PerformClick()
+                        records.Add(TokenRecord("2468"))
+                    End Sub)
 
                 ' Reopened: the user is listed again from the token, then deleted.
-                started = False
-                answer.Custom = Function(f As Form)
-                                    If f.GetType().Name = "MessageBoxForm" Then messages.Add(MessageText(f))
-                                    If Not TypeOf f Is frmGinaManager OrElse started Then Return False
-                                    started = True
-                                    Dim g As frmGinaManager = CType(f, frmGinaManager)
-                                    f.BeginInvoke(New Action(
-                                        Sub()
-                                            listed.Add(g.lvUsers.Items(0).Text & "@" & g.lvUsers.Items(0).SubItems(1).Text)
-                                            g.lvUsers.Items(0).Selected = True
-                                            g.btnDel.PerformClick()
-                                            listed.Add(g.lvUsers.Items.Count.ToString())
-                                            g.btnOk.PerformClick()
-                                        End Sub))
-                                    Return True
-                                End Function
-                manage.PerformClick()
+                Manage(agent, answer, messages,
+                    Sub(g)
+                        listed.Add(g.lvUsers.Items(0).Text & "@" & g.lvUsers.Items(0).SubItems(1).Text)
+                        g.lvUsers.Items(0).Selected = True
+                        g.btnDel.PerformClick()
+                        listed.Add(g.lvUsers.Items.Count.ToString())
+                    End Sub)
 
                 Assert.Equal(New String() {main.frm_Gina_Manager_msg_complete_fields, main.frm_Gina_Manager_msg_user_save_ok, _
                                            main.frm_Gina_Manager_msg_no_more_users, main.frm_Gina_Manager_msg_user_save_ok, _
@@ -93,6 +96,47 @@ Public Class WindowsLogonTests
                 Environment.SetEnvironmentVariable("BELLENO_EPASS_TOKEN", Nothing)
                 StopAgent(agent)
             End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The Mobile edition (no token plugged): the user saved is kept in the program's folder, listed
+    ''' again after Refresh and after a new start.
+    ''' </summary>
+    <Fact>
+    Public Sub MobileEditionKeepsTheUserWithoutAToken()
+        Environment.SetEnvironmentVariable("BELLENO_EPASS_TOKEN", Nothing)
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "1357"
+            answer.Pin = "1357"
+            Dim messages As New List(Of String)
+            Dim listed As New List(Of String)
+            Dim agent As CBelleno = NewAgent(NewFolder())
+            Try
+                Assert.Equal(Certificato.VERSIONE_BELLENO.MOBILE, main.mnkCertificato.VersioneBelleno)
+                Manage(agent, answer, messages,
+                    Sub(g)
+                        g.txtUser.Text = "lucia" : g.txtPwd.Text = "pw" : g.txtConfirm.Text = "pw" : g.txtDomain.Text = "ufficio"
+                        g.btnSave.PerformClick()
+                        g.btnRefresh.PerformClick()
+                        listed.Add(g.lvUsers.Items(0).Text & "@" & g.lvUsers.Items(0).SubItems(1).Text)
+                    End Sub)
+            Finally
+                StopAgent(agent)
+            End Try
+            agent = NewAgent(NewFolder())
+            Try
+                Manage(agent, answer, messages,
+                    Sub(g)
+                        listed.Add(g.lvUsers.Items(0).Text & "@" & g.lvUsers.Items(0).SubItems(1).Text)
+                        g.lvUsers.Items(0).Selected = True
+                        g.btnDel.PerformClick()
+                    End Sub)
+            Finally
+                StopAgent(agent)
+            End Try
+            Assert.Equal(New String() {main.frm_Gina_Manager_msg_user_save_ok, main.frm_Gina_Manager_msg_user_del_ok}, messages.ToArray())
+            Assert.Equal(New String() {"lucia@UFFICIO", "lucia@UFFICIO"}, listed.ToArray())
         End Using
     End Sub
 

@@ -7,10 +7,12 @@
  *   char *ReadTokenInfo(const char *pin, int *tokenInfoSize)
  *   int   WriteTokenInfo(const char *pin, const char *tokenInfo, int tokenInfoSize)
  *
- * The token keeps one record per PIN (the agent writes "user,password,DOMAIN"). Here the records
- * sit in the file "<BELLENO_EPASS_TOKEN>.tokeninfo", next to the token stand-in's state file
- * (stubs/EPassToken/SePassClass.vb), one "<pin>\t<record>" a line. While the token is unplugged
- * (the variable unset or its file missing) ReadTokenInfo returns NULL and WriteTokenInfo -1.
+ * The token keeps one record per PIN (the agent writes "user,password,DOMAIN"), one
+ * "<pin>\t<record>" a line. With the token plugged (Office edition) the records sit in the file
+ * "<BELLENO_EPASS_TOKEN>.tokeninfo", next to the token stand-in's state file
+ * (stubs/EPassToken/SePassClass.vb). Without it (the variable unset or its file missing: the
+ * Mobile edition, which keeps its data in the program's folder) they sit in "tokeninfo.dat" in the
+ * folder of the running program, the one this library is loaded from beside Belleno.exe.
  *
  * Marshalling (Declare ... Lib "sGina.dll", ANSI): the PIN is a Char() without a terminating
  * NUL; Mono converts it to a NUL-terminated UTF-8 copy, which is what is read here (the .NET
@@ -21,8 +23,11 @@
  * and the record's length on return. NULL when the PIN has no record. The returned pointer is a
  * buffer of this library, valid until the next call: the agent never frees it (it only copies
  * it with Marshal.PtrToStringAnsi).
- * WriteTokenInfo: 0 when stored, -1 when the token is absent or the file cannot be written.
+ * WriteTokenInfo: 0 when stored, -1 when the file cannot be written.
  */
+#define _GNU_SOURCE
+#include <dlfcn.h>
+#include <libgen.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -33,13 +38,20 @@
 
 static char g_record[MAX_RECORD + 1];
 
-/* The records' file, or NULL while the token is unplugged. */
+/* The records' file: beside the plugged token, else in the program's folder. */
 static const char *state_file(void)
 {
     static char path[4096];
+    char lib[4096];
+    Dl_info self;
     const char *token = getenv("BELLENO_EPASS_TOKEN");
-    if (token == NULL || *token == '\0' || access(token, F_OK) != 0) return NULL;
-    snprintf(path, sizeof(path), "%s.tokeninfo", token);
+    if (token != NULL && *token != '\0' && access(token, F_OK) == 0) {
+        snprintf(path, sizeof(path), "%s.tokeninfo", token);
+        return path;
+    }
+    if (dladdr((void *)state_file, &self) == 0 || self.dli_fname == NULL) return NULL;
+    snprintf(lib, sizeof(lib), "%s", self.dli_fname);
+    snprintf(path, sizeof(path), "%s/tokeninfo.dat", dirname(lib));
     return path;
 }
 
