@@ -396,6 +396,7 @@ Public Class CMobile
                 End If
 
             End If
+            Return True
         Catch ex As Exception
             log.Error("#5# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
             Return False
@@ -456,7 +457,7 @@ Public Class CMobile
                 ' \ 15 + 1) * 16 + 1 = 49.
                 l_BytesOut = Marshal.AllocHGlobal(((l_BytesInLen \ 15) + 1) * 16 + 1) ' allocate for crypted string
                 result = Crypto.aes_encrypt(alg, bytesIn, l_BytesOut, l_BytesInLen)
-                ReDim bytesIn(result)
+                ReDim bytesIn(result - 1)
                 Marshal.Copy(l_BytesOut, bytesIn, 0, result)
 
                 strCrypt = System.Text.Encoding.Unicode.GetString(bytesIn)
@@ -482,7 +483,7 @@ Public Class CMobile
                 l_BytesOut = Marshal.AllocHGlobal(((l_BytesInLen \ 15) + 1) * 16 + 1) ' allocate for crypted string
                 result = Crypto.aes_decrypt(alg, bytesIn, l_BytesOut, l_BytesInLen)
 
-                ReDim bytesIn(result)
+                ReDim bytesIn(result - 1)
                 Marshal.Copy(l_BytesOut, bytesIn, 0, result)
 
                 strCrypt = System.Text.Encoding.Unicode.GetString(bytesIn)
@@ -770,8 +771,8 @@ Public Class CMobile
             Dim tempPwd As String = String.Join(",", New String() {user, pwd, domain.ToUpper})
             If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempPwd.ToCharArray(), tempPwd.Length) = -1 Then
                 log.Error("AggiungiUtente - errore sGina")
+                Return False
             End If
-            ' Returns True even when the write reports -1; that failure only appears in the log.
             Return True
         Catch ex As Exception
             log.Error("#13# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
@@ -794,6 +795,7 @@ Public Class CMobile
 
                 If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempStr.ToCharArray(), tempStr.Length) = -1 Then
                     log.Error("CambiaPassword - errore sGina")
+                    Return False
                 End If
 
                 Return True

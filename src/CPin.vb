@@ -154,7 +154,7 @@ Public Class CPin
                 'automaticamente focalizzata l'app (Outlook) la MsgBox non appare piu'
                 'e ci si ritrova bloccati.
                 MsgBox(frm_PIN_msg_Close_App.Replace("[Belleno]", strProductName))
-                If (m_actualPinLeft.Equals(0) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)) Then
+                If (m_actualPinLeft.Equals(0) AndAlso ((mnkCertificato Is Nothing AndAlso Not (main.myToken Is Nothing) AndAlso main.myToken.Init) OrElse (Not (mnkCertificato Is Nothing) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)))) Then
                     Security.Feitian.TokenEPass1K.Formatta()
                 End If
                 CheckPinWithoutThread = -100
@@ -257,7 +257,7 @@ Public Class CPin
                         'automaticamente focalizzata l'app (Outlook) la MsgBox non appare piu'
                         'e ci si ritrova bloccati.
                         MsgBox(frm_PIN_msg_Close_App.Replace("[Belleno]", strProductName))
-                        If (m_actualPinLeft.Equals(0) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)) Then
+                        If (m_actualPinLeft.Equals(0) AndAlso ((mnkCertificato Is Nothing AndAlso Not (main.myToken Is Nothing) AndAlso main.myToken.Init) OrElse (Not (mnkCertificato Is Nothing) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)))) Then
                             Security.Feitian.TokenEPass1K.Formatta()
                         End If
                         CheckPin = -100

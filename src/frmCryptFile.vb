@@ -166,6 +166,7 @@ Partial Public Class frmCryptFile
         Catch ex As Exception
             log.Error("#95# Catturata eccezione: " + ex.ToString + ControlChars.NewLine + "Sorgente eccezione: " + ex.StackTrace)
             MsgBox(frm_CryptFile_Problem)
+            Me.Visible = True
         Finally
             ' se sono stato aperto dalla GUI per cliccare su un file mnk
             If btnChoiceFile.Enabled = False Then

@@ -38,14 +38,17 @@ Public Class CryptographyTests
         Assert.Equal("", cipher)
     End Sub
 
-    ''' <summary>The recorded program's MD5, timed with HiResTimer over the kernel32 stand-in.</summary>
+    ''' <summary>
+    ''' The recorded program's MD5, timed with HiResTimer over the kernel32 stand-in: two hex digits
+    ''' a byte (this file's hash has bytes below 16).
+    ''' </summary>
     <Fact>
     Public Sub Md5OfAFileIsItsHashInHex()
         Dim fileName As String = Path.GetTempFileName()
         Dim content(5000) As Byte
         Call New Random(3).NextBytes(content)
         File.WriteAllBytes(fileName, content)
-        Dim expected As String = String.Concat(System.Security.Cryptography.MD5.Create().ComputeHash(content).Select(Function(b) String.Format("{0:X1}", b)))
+        Dim expected As String = String.Concat(System.Security.Cryptography.MD5.Create().ComputeHash(content).Select(Function(b) String.Format("{0:X2}", b)))
         Assert.Equal(expected, MD5.CalcoloMD5(fileName))
     End Sub
 

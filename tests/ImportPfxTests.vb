@@ -172,4 +172,45 @@ Public Class ImportPfxTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Certificates saved by an older build (a.mmnk with its password in certs.dat, keyed by the
+    ''' MD5 of its name and encrypted the old way) become a.ocert and certs.mdat under the current
+    ''' key, and the conversion reports success.
+    ''' </summary>
+    <Fact>
+    Public Sub OldCertificatesAreConvertedWithTheirPasswords()
+        Dim pfxFile As String = Prepare()
+        Try
+            main.configMnk = New CConfig(Path.Combine(Path.GetDirectoryName(pfxFile), "config.dat"))
+            main.myToken = Nothing
+            main.mnkCertificato = Nothing
+            main.myCPin = New CPin()
+            Using answer As New DialogAnswerer()
+                answer.Pin = DEFAULT_PIN
+                Assert.Equal(0, main.myCPin.CheckPinWithoutThread())
+            End Using
+            Dim serial As Object = GetType(CMobile).GetMethod("GetDriveSerialNumber", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, New Object() {CStr(Application.StartupPath(0))})
+            Dim key As String = serial.ToString() & DEFAULT_PIN
+            Dim password() As Byte = System.Text.Encoding.Unicode.GetBytes("segreto")
+            Assert.Equal(0, Belleno.Cryptography.Aes.Encrypt(password, DEFAULT_PIN))
+            Directory.CreateDirectory(CertsFolder)
+            Dim tdes As New TripleDES2()
+            tdes.key = key
+            File.WriteAllBytes(Path.Combine(CertsFolder, "a.mmnk"), tdes.Encrypt("contenuto"))
+            File.WriteAllText(Path.Combine(CertsFolder, "certs.dat"), Belleno.Cryptography.MD5.HashString("a.mmnk", False) & vbCrLf & _
+                              System.Text.Encoding.Unicode.GetString(password) & vbCrLf, System.Text.Encoding.Unicode)
+
+            Assert.True(CMobile.RiCrittografaVecchiCertificati())
+            Dim certificato() As Byte = Nothing
+            Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInByte(certificato, Path.Combine(CertsFolder, "a.ocert"), key))
+            Assert.Equal(System.Text.Encoding.ASCII.GetBytes("contenuto"), certificato)
+            Dim dati As String = ""
+            Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInString(dati, Path.Combine(CertsFolder, "certs.mdat"), key))
+            Assert.Equal("<Certs><Cert File=""a.ocert"">segreto</Cert></Certs>", dati)
+            Assert.False(File.Exists(Path.Combine(CertsFolder, "a.mmnk")))
+        Finally
+            Cleanup(pfxFile)
+        End Try
+    End Sub
+
 End Class

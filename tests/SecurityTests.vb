@@ -107,6 +107,32 @@ Public Class SecurityTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The token in use before any certificate is loaded (as at the first start): when its last
+    ''' retry is used, the lock-out is reported and the token's initialisation page is opened.
+    ''' </summary>
+    <Fact>
+    Public Sub TokenPinLocksOutWhenTheTokenRetriesRunOutWithNoCertificate()
+        Dim token As String = Path.Combine(NewFolder(), "token")
+        System.IO.File.WriteAllText(token, "pin=4321" & vbLf & "retries=2" & vbLf & "maxretries=10" & vbLf)
+        Environment.SetEnvironmentVariable("BELLENO_EPASS_TOKEN", token)
+        Try
+            main.configMnk = New CConfig(Path.Combine(NewFolder(), "config.dat"))
+            main.mnkCertificato = Nothing
+            main.myToken = New Belleno.Security.Feitian.TokenEPass1K()
+            main.strInitTokenUrl = "http://localhost/belleno/inittoken"
+            Using answer As New DialogAnswerer()
+                answer.Pin = "1111"
+                Assert.Equal(CPin.PIN_WRONG, New CPin().CheckPinWithoutThread())
+            End Using
+            Assert.Equal(0, main.myToken.RetryLeft)
+            Assert.Equal(main.strInitTokenUrl, SHDocVw.InternetExplorerClass.Addresses.Last())
+        Finally
+            Environment.SetEnvironmentVariable("BELLENO_EPASS_TOKEN", Nothing)
+            main.myToken = Nothing
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ChangingTheSoftwarePinStoresItsHash()
         main.configMnk = New CConfig(Path.Combine(NewFolder(), "config.dat"))

@@ -101,7 +101,8 @@ Public Class WindowsLogonTests
 
     ''' <summary>
     ''' The Mobile edition (no token plugged): the user saved is kept in the program's folder, listed
-    ''' again after Refresh and after a new start.
+    ''' again after Refresh and after a new start. A password longer than a record holds is not
+    ''' written, and the save says so, for a new user and for a changed password.
     ''' </summary>
     <Fact>
     Public Sub MobileEditionKeepsTheUserWithoutAToken()
@@ -111,15 +112,21 @@ Public Class WindowsLogonTests
             answer.Pin = "1357"
             Dim messages As New List(Of String)
             Dim listed As New List(Of String)
+            Dim tooLong As New String("x"c, 20000)
             Dim agent As CBelleno = NewAgent(NewFolder())
             Try
                 Assert.Equal(Certificato.VERSIONE_BELLENO.MOBILE, main.mnkCertificato.VersioneBelleno)
                 Manage(agent, answer, messages,
                     Sub(g)
-                        g.txtUser.Text = "lucia" : g.txtPwd.Text = "pw" : g.txtConfirm.Text = "pw" : g.txtDomain.Text = "ufficio"
+                        g.txtUser.Text = "lucia" : g.txtPwd.Text = tooLong : g.txtConfirm.Text = tooLong : g.txtDomain.Text = "ufficio"
+                        g.btnSave.PerformClick()
+                        g.txtPwd.Text = "pw" : g.txtConfirm.Text = "pw"
                         g.btnSave.PerformClick()
                         g.btnRefresh.PerformClick()
                         listed.Add(g.lvUsers.Items(0).Text & "@" & g.lvUsers.Items(0).SubItems(1).Text)
+                        g.lvUsers.Items(0).Selected = True
+                        g.txtPwd.Text = tooLong : g.txtConfirm.Text = tooLong
+                        g.btnSave.PerformClick()
                     End Sub)
             Finally
                 StopAgent(agent)
@@ -135,8 +142,10 @@ Public Class WindowsLogonTests
             Finally
                 StopAgent(agent)
             End Try
-            Assert.Equal(New String() {main.frm_Gina_Manager_msg_user_save_ok, main.frm_Gina_Manager_msg_user_del_ok}, messages.ToArray())
+            Assert.Equal(New String() {main.frm_Gina_Manager_No_Insert, main.frm_Gina_Manager_msg_user_save_ok, _
+                                       main.frm_Gina_Manager_msg_user_save_error, main.frm_Gina_Manager_msg_user_del_ok}, messages.ToArray())
             Assert.Equal(New String() {"lucia@UFFICIO", "lucia@UFFICIO"}, listed.ToArray())
+            Assert.Null(TokenRecord("1357"))
         End Using
     End Sub
 

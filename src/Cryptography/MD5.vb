@@ -57,8 +57,8 @@ Public Class MD5
 
     Public Shared Function CalcoloMD5(ByVal procFileName As String) As String
         Dim myMD5 As String = ""
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As FileStream
             Dim mytimer As HiResTimer
 
             ' definisce il tempo di inizio
@@ -80,12 +80,13 @@ Public Class MD5
 
             Dim b As Byte
             For Each b In hash
-                sb.Append(String.Format("{0:X1}", b))
+                sb.Append(String.Format("{0:X2}", b))
             Next
             myMD5 = sb.ToString()
         Catch ex As Exception
             log.Error("#1# Catturata eccezione con causa: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
         Finally
+            If Not fs Is Nothing Then fs.Close()
         End Try
         Return myMD5
     End Function

@@ -212,6 +212,7 @@ Public Class WindowsLogin
                         ElseIf DialogoSure.DialogResult = Windows.Forms.DialogResult.No Then
                             log.Debug("Disinstallazione Windows Logon abortita")
                         End If
+                        DialogoSure.Dispose()
                 End Select
             Else
                 retCode = CConst.GINA_FILE_ERROR_FILE_NOT_PRIVELEDGES

@@ -100,6 +100,7 @@ Namespace Security.Feitian
                 Dim regSubKey As RegistryKey = regroot.OpenSubKey("SOFTWARE\Microsoft\Cryptography\Calais\Readers\FT VR1000 0\", False)
                 If (Not (regSubKey) Is Nothing) Then
                     result = True
+                    regSubKey.Close()
                     regSubKey = Nothing
                 End If
                 Return result
@@ -476,10 +477,11 @@ Exit_Function:
 
         ''' <summary>
         ''' On success it returns the counter. If no token is found, ErrorCode is set to the raw
-        ''' code 6 and the default 0 is returned. Any other open failure logs and calls itself
-        ''' again.
+        ''' code 6 and the default 0 is returned. Any other open failure logs, closes the device and
+        ''' calls itself again after a pause, up to tentativi times; then ErrorCode is 40 (token
+        ''' busy, as in Login) and the default 0 is returned.
         ''' </summary>
-        Private Function GetPINCounterLeft() As Int32
+        Private Function GetPINCounterLeft(Optional ByVal tentativi As Integer = 10) As Int32
             On Error Resume Next
 
             Dim lsDummy As String = ""
@@ -506,11 +508,16 @@ Exit_Function:
                 Me.m_errorCode = esitoRitorno
                 Me.m_ePass.CloseDevice()
 
-            Else
+            ElseIf tentativi > 0 Then
                 log.Error("#19# Token occupato.")
                 '#19#
 
-                GetPINCounterLeft = Me.GetPINCounterLeft()
+                Me.m_ePass.CloseDevice()
+                System.Threading.Thread.Sleep(500)
+                GetPINCounterLeft = Me.GetPINCounterLeft(tentativi - 1)
+            Else
+                Me.m_errorCode = 40
+                Me.m_ePass.CloseDevice()
             End If
 
         End Function
