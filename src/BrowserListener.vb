@@ -182,6 +182,9 @@ Public Shared Function ObjectFromLresult( _
 
     Public Sub Uninstall()
         Me.Finalize()
+        ' Detaches both sinks from the browser, as OnQuit does.
+        If Cookie <> -1 Then icp.Unadvise(Cookie)
+        If BrowCookie <> -1 Then BrowIcp.Unadvise(BrowCookie)
         Cookie = -1
         BrowCookie = -1
 
@@ -403,9 +406,10 @@ Public Shared Function ObjectFromLresult( _
     End Sub
 
     Public Sub OnQuit() Implements SHDocVw.DWebBrowserEvents2.OnQuit
-        ' Releases both sinks and returns both cookies to -1.
+        ' Releases both sinks and returns both cookies to -1. The document sink is live only
+        ' between a DocumentComplete and the next NavigateComplete2.
         icp.Unadvise(Cookie)
-        BrowIcp.Unadvise(BrowCookie)
+        If BrowCookie <> -1 Then BrowIcp.Unadvise(BrowCookie)
         Cookie = -1
         BrowCookie = -1
         mappa.Clear()

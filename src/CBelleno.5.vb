@@ -203,11 +203,12 @@ Partial Public Class CBelleno
 
                     End If
 
-                    ' When the token check fails, StartTimers is not called here, so monitoring
-                    ' stays stopped after this tick.
+                    ' When the token check fails no login is made; the Finally below starts the
+                    ' timers again, so monitoring goes on.
                     If ret Then
 
-                        main.ShellWindowsHandler.DisableToolbar()
+                        ' Without the Smart Panel (WantTB off) there is no handler.
+                        If Not main.ShellWindowsHandler Is Nothing Then main.ShellWindowsHandler.DisableToolbar()
 
                         arrList = New ArrayList
                         arrListNomi = New ArrayList
@@ -241,14 +242,16 @@ Partial Public Class CBelleno
 
                         ' selectedIndex stays -1 when the dialog is cancelled or no macro matched.
                         AutoLogin(selectedIndex)
-
-                        StartTimers()
                     End If
 
                 End If
             Catch ex As Exception
                 log.Error("#48# Catturata Eccezione: " & ex.Message & vbCrLf & _
                                                "Sorgente eccezione: " & ex.StackTrace)
+            Finally
+                ' The timers stopped above start again after a refused token or an error too;
+                ' when they were not stopped this does nothing.
+                StartTimers()
             End Try
 
         End If

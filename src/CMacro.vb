@@ -228,13 +228,12 @@ Public Class CMacro
 
     ''' <summary>
     ''' Stored as Boolean but exposed as the text "True" or "False". When ApplicationName is
-    ''' "iexplorer" in any casing, the result is True. The getter also writes True into the field,
-    ''' so it stays True after ApplicationName changes.
+    ''' "iexplorer" in any casing, the result is True; reading it changes nothing.
     ''' </summary>
     Public Property IsToolBarMacro() As String
         Get
             If Me.ApplicationName.ToLower.Equals("iexplorer") Then
-                Me.m_IsToolBarMacro = True
+                Return CStr(True)
             End If
             Return CStr(Me.m_IsToolBarMacro)
         End Get

@@ -58,7 +58,9 @@ Public Class CMacroCollection
 			'method file data.dat and/or tb.dat exists. If yes update to the
 			'new xml cript file.
 			Dim macrDir As String = Me.m_pathXML.Substring(0, Me.m_pathXML.LastIndexOf("\"))
-			' data.dat is converted before tb.dat, so its macros come first in the list. The
+			' An existing list is loaded first, so that converted macros are added after its own.
+			If System.IO.File.Exists(Me.m_pathXML) Then Me.m_lista = Me.LoadCollectionFromCryptoXML(Me.m_xmlDoc)
+			' data.dat is converted before tb.dat, so its macros come before tb.dat's. The
 			' old files are deleted only when conversion returns True; otherwise they stay for
 			' the next run.
 			If System.IO.File.Exists(macrDir & "\data.dat") Then
@@ -276,6 +278,9 @@ Public Class CMacroCollection
 						resUnitOp = 0
 						Throw New Exception("REMOVE BELLENO: Errore nella funzione DelMacroFile")
 					End If
+				Else
+					' An unread list is not written back empty.
+					Throw New Exception("REMOVE BELLENO: Errore nella funzione DecFileInString")
 				End If
 			End If
 
@@ -284,8 +289,8 @@ Public Class CMacroCollection
 			xmlStr = xmlDoc.InnerXml
 			encRes = Belleno.Cryptography.Utility.EncStringInFile(xmlStr, Me.m_pathXML, "YOUR_MACRO_ENCRYPTION_KEY")
 			If encRes.Equals(0) Then
-				' m_lista is rebuilt from the file just written.
-				Me.m_lista = LoadCollectionFromCryptoXML(xmlDoc)
+				' m_lista and m_xmlDoc, which Add writes, are rebuilt from the file just written.
+				Me.m_lista = LoadCollectionFromCryptoXML(Me.m_xmlDoc)
 				resUnitOp = 1
 			Else
 				resUnitOp = 0
@@ -335,8 +340,9 @@ Public Class CMacroCollection
 				resUnitOp = Belleno.Cryptography.Utility.EncStringInFile(xmlStr, Me.m_pathXML, "YOUR_MACRO_ENCRYPTION_KEY")
 				If resUnitOp.Equals(0) Then
 					' Returns 1 only when the write succeeds; a decryption failure or an
-					' exception leaves the default 0.
-					Me.m_lista = LoadCollectionFromCryptoXML(xmlDoc)
+					' exception leaves the default 0. m_xmlDoc, which Add writes, is
+					' reloaded with m_lista.
+					Me.m_lista = LoadCollectionFromCryptoXML(Me.m_xmlDoc)
 					Modify = 1
 				Else
 					Modify = 0
@@ -598,14 +604,16 @@ Public Class CMacroCollection
 						macroEle = rootElm.ChildNodes(i)
 						newMacro = New CMacro
 						' Old tag names differ from the new ones (AppName, FrameURL,
-						' WindowClassName), and the lookup is case-sensitive. A missing
-						' element throws and False is returned, but the macros converted
-						' before it are already saved in the new file.
+						' WindowClassName), and the lookup is case-sensitive. The old tb.xml
+						' has no FileSize, FrameName, FrameURL, IEToolbarSize or MD5, so those
+						' keep the CMacro defaults when missing. Another missing element
+						' throws and False is returned, but the macros converted before it
+						' are already saved in the new file.
 						newMacro.ApplicationName = macroEle.GetElementsByTagName("AppName")(0).InnerText
-						newMacro.FileSize = CLng(macroEle.GetElementsByTagName("FileSize")(0).InnerText)
-						newMacro.FrameName = macroEle.GetElementsByTagName("FrameName")(0).InnerText
-						newMacro.FrameUrl = macroEle.GetElementsByTagName("FrameURL")(0).InnerText
-						newMacro.IEToolbarSize = CLng(macroEle.GetElementsByTagName("IEToolbarSize")(0).InnerText)
+						If macroEle.GetElementsByTagName("FileSize").Count > 0 Then newMacro.FileSize = CLng(macroEle.GetElementsByTagName("FileSize")(0).InnerText)
+						If macroEle.GetElementsByTagName("FrameName").Count > 0 Then newMacro.FrameName = macroEle.GetElementsByTagName("FrameName")(0).InnerText
+						If macroEle.GetElementsByTagName("FrameURL").Count > 0 Then newMacro.FrameUrl = macroEle.GetElementsByTagName("FrameURL")(0).InnerText
+						If macroEle.GetElementsByTagName("IEToolbarSize").Count > 0 Then newMacro.IEToolbarSize = CLng(macroEle.GetElementsByTagName("IEToolbarSize")(0).InnerText)
 
 						'Get the original file name 
 						'Input: .mnk file
@@ -629,7 +637,7 @@ Public Class CMacroCollection
 						newMacro.MacroFileName = macroFileName
 						newMacro.MacroName = macroEle.GetElementsByTagName("MacroName")(0).InnerText
 						newMacro.MacroTime = macroEle.GetElementsByTagName("MacroTime")(0).InnerText
-						newMacro.MD5 = macroEle.GetElementsByTagName("MD5")(0).InnerText
+						If macroEle.GetElementsByTagName("MD5").Count > 0 Then newMacro.MD5 = macroEle.GetElementsByTagName("MD5")(0).InnerText
 						newMacro.Notes = macroEle.GetElementsByTagName("Notes")(0).InnerText
 						newMacro.URL = macroEle.GetElementsByTagName("URL")(0).InnerText
 						newMacro.WindowCaption = macroEle.GetElementsByTagName("WindowCaption")(0).InnerText
@@ -643,7 +651,8 @@ Public Class CMacroCollection
 						'Add new macro to the macro list and to the new cript xml file
 						Me.m_currentMacro = newMacro
 						Me.AddCurrentMacroInLista()
-						Me.SaveCurrentMacroInCryptoXML()
+						' A macro not written to the new file keeps the old files for the next run.
+						If Not Me.SaveCurrentMacroInCryptoXML() Then Return False
 						newMacro = Nothing
 					Next
 				End If

@@ -41,7 +41,7 @@ Public Class HookMessagesHelper
     End Sub
 
     Private Function MouseProc(ByVal code As Int32, ByVal wParam As Int32, ByVal lParam As IntPtr) As Int32
-        Dim ret As Int32 = Hooking.CallNextHookEx(m_hook, code, wParam, lParam.ToInt32)
+        Dim ret As Int32 = Hooking.CallNextHookEx(m_hook, code, wParam, lParam)
         Try
             If code >= 0 AndAlso wParam = WM_LBUTTONUP AndAlso m_hook <> IntPtr.Zero Then
                 UninstallForceHook()

@@ -80,11 +80,9 @@ Module MdlXmlManage
                 'Salvo il treeview aggiornato.
                 RetCode = Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
                 If RetCode.Equals(0) Then
-
-
+                    'aggiungo il nodo al treeview solo se salvato
+                    newTn = Node.Nodes.Add(FolderName)
                 End If
-                'aggiungo il nodo al treeview
-                newTn = Node.Nodes.Add(FolderName)
                 GENERIC_INFO_XML = Nothing
             End If
         Catch ex As Exception
@@ -792,6 +790,8 @@ Module MdlXmlManage
             Else
                 Normalized = MacroStr
             End If
+            ' Any other character not allowed in a name, such as "+", "#" or "*", becomes "-" too.
+            Normalized = New String(Array.ConvertAll(Normalized.ToCharArray(), Function(c As Char) If(XmlConvert.IsNCNameChar(c), c, "-"c)))
             Dim NoLeadingDash As Boolean = False
             If Normalized.StartsWith("-") Then
                 Do While Not NoLeadingDash

@@ -126,7 +126,7 @@ Public Class RecPlay
 
     Private Function RecordProc(ByVal code As Int32, ByVal wParam As Int32, ByVal lParam As IntPtr) As Int32
         Try
-            If code < 0 Then Return Hooking.CallNextHookEx(m_hook, code, wParam, lParam.ToInt32)
+            If code < 0 Then Return Hooking.CallNextHookEx(m_hook, code, wParam, lParam)
             If code = HC_ACTION Then
                 Dim ev As Hook.typEventMsg = CType(Marshal.PtrToStructure(lParam, GetType(Hook.typEventMsg)), Hook.typEventMsg)
                 Dim w As New BinaryWriter(m_output)
@@ -150,7 +150,7 @@ Public Class RecPlay
     ''' </summary>
     Private Function PlaybackProc(ByVal code As Int32, ByVal wParam As Int32, ByVal lParam As IntPtr) As Int32
         Try
-            If code < 0 Then Return Hooking.CallNextHookEx(m_hook, code, wParam, lParam.ToInt32)
+            If code < 0 Then Return Hooking.CallNextHookEx(m_hook, code, wParam, lParam)
             Select Case code
                 Case HC_GETNEXT
                     Dim ev As Hook.typEventMsg = m_events(m_next)

@@ -72,7 +72,7 @@ Public Class frm_SalvaUrl
                         m.FrameName = ""
                         m.FrameUrl = ""
                         m.MacroName = txt_URL.Text & " · " & txt_MacroName.Text
-                        m.MacroTime = Now.ToString("yyyy-MM-dd hh:mm:ss")
+                        m.MacroTime = Now.ToString("yyyy-MM-dd HH:mm:ss")
                         m.IEToolbarSize = 0
                         m.Notes = ""
 

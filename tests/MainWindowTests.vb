@@ -104,6 +104,66 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ' A login of the list with its recording in main.macroFilePath.
+    Private Shared Function NuovaMacro(ByVal dir As String, ByVal nome As String, ByVal registrazione As String) As CMacro
+        File.WriteAllText(Path.Combine(dir, registrazione), "x")
+        Dim m As New CMacro()
+        m.ApplicationName = "outlook"
+        m.MacroName = nome
+        m.MacroFileName = registrazione
+        Return m
+    End Function
+
+    <Fact>
+    Public Sub MacroAddedAfterARenameOrADeleteKeepsThem()
+        Dim dir As String = Prepara()
+        Dim programma As String = Path.Combine(Application.StartupPath, "macros")
+        Dim creata As Boolean = Not Directory.Exists(programma)
+        Directory.CreateDirectory(programma)
+        File.WriteAllText(Path.Combine(programma, "banca.mrec"), "x")
+        Try
+            Dim posta As CMacro = NuovaMacro(dir, "Posta", "posta.mrec")
+            Assert.Equal(1, main.macros.Add(posta))
+            Dim rinominata As CMacro = NuovaMacro(dir, "Posta di casa", "posta.mrec")
+            Assert.Equal(1, main.macros.Modify(posta, rinominata))
+            Assert.Equal(2, main.macros.Add(NuovaMacro(dir, "Banca", "banca.mrec")))
+            Dim salvate As New CMacroCollection(dir & "\macro.dat", "")
+            Assert.Equal(New String() {"Posta di casa", "Banca"}, salvate.ListaMacro.Select(Function(m) m.MacroName).ToArray())
+
+            Assert.Equal(1, main.macros.Remove(New TreeNode("Banca"), False))
+            Assert.Equal(2, main.macros.Add(NuovaMacro(dir, "Lavoro", "lavoro.mrec")))
+            salvate = New CMacroCollection(dir & "\macro.dat", "")
+            Assert.Equal(New String() {"Posta di casa", "Lavoro"}, salvate.ListaMacro.Select(Function(m) m.MacroName).ToArray())
+        Finally
+            File.Delete(Path.Combine(programma, "banca.mrec"))
+            If creata Then Directory.Delete(programma, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RemoveLeavesAListItCannotReadAsItIs()
+        Dim dir As String = Prepara()
+        Assert.Equal(1, main.macros.Add(NuovaMacro(dir, "Posta", "posta.mrec")))
+        ' The list file cut short: it no longer decrypts.
+        Dim lista As String = Path.Combine(dir, "macro.dat")
+        Dim tronca As Byte() = File.ReadAllBytes(lista).Take(CInt(New FileInfo(lista).Length) - 5).ToArray()
+        File.WriteAllBytes(lista, tronca)
+        Assert.Equal(0, main.macros.Remove(New TreeNode("Posta"), False))
+        Assert.Equal(tronca, File.ReadAllBytes(lista))
+    End Sub
+
+    <Fact>
+    Public Sub MacroWithAnyCharacterInItsNameIsSavedInTheTree()
+        Dim dir As String = Prepara()
+        Assert.Equal(1, main.macros.Add(NuovaMacro(dir, "C++ #1 *", "c.mrec")))
+        Using answer As New DialogAnswerer(), frm As New frmBelleno(Nothing, False, False, False)
+            frm.NodeToOpen = "Belleno"
+            frm.Show()
+            Assert.Contains("descr=""C++ #1 *""", AlberoSalvato())
+            Assert.NotNull(frmBelleno.CercaNodo(frm.tvAccessi.Nodes, "C++ #1 *"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub IdentityEntriesAreSavedAndDeletedInIdentitaMdat()
         Dim dir As String = Prepara()

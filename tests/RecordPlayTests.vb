@@ -138,6 +138,49 @@ Public Class RecordPlayTests
         End Using
     End Sub
 
+    ' An old toolbar list (tb.dat) in its own structure, encrypted with the PIN as the old
+    ' program did. The converter reads the macros from the root's second child on.
+    Private Shared Sub OldToolbarList(ByVal dir As String, ByVal pin As String)
+        Dim plain As String = Path.Combine(dir, "vecchio.xml")
+        System.IO.File.WriteAllText(plain, "<?xml version=""1.0""?><Macros><!-- Belleno --><Macro>" &
+            "<AppName>iexplorer</AppName><MacroFileName>banca.mnk</MacroFileName><MacroName>Banca</MacroName>" &
+            "<MacroTime>2008-03-14 15:30:00</MacroTime><Notes>conto</Notes><URL>https://banca.example/login</URL>" &
+            "<WindowCaption>Banca - Login</WindowCaption><WindowClassName>IEFrame</WindowClassName><WindowStatus>0</WindowStatus>" &
+            "<WindowXDim>800</WindowXDim><WindowXPosition>0</WindowXPosition><WindowYDim>600</WindowYDim><WindowYPosition>0</WindowYPosition>" &
+            "</Macro></Macros>")
+        Assert.Equal(0, mySecurity.EncFile(pin, plain, Path.Combine(dir, "tb.dat"), Crypter.CryptAlgorithms.Rijndael))
+        System.IO.File.Delete(plain)
+    End Sub
+
+    <Fact>
+    Public Sub OldToolbarListIsAddedToTheSavedMacros()
+        Dim dir As String = NewFolder()
+        main.macroFilePath = dir & "\"
+        System.IO.File.WriteAllText(Path.Combine(dir, "posta.mrec"), "x")
+        System.IO.File.WriteAllText(Path.Combine(dir, "banca.mmnk"), "x")
+        Dim macro As New CMacro
+        macro.ApplicationName = "notepad"
+        macro.MacroName = "Posta"
+        macro.MacroFileName = "posta.mrec"
+        Assert.Equal(1, New CMacroCollection(dir & "\macro.dat", "").Add(macro))
+        OldToolbarList(dir, "2468")
+
+        Dim macros As New CMacroCollection(dir & "\macro.dat", "2468")
+        Assert.Equal(New String() {"Posta", "Banca"}, macros.ListaMacro.Select(Function(m) m.MacroName).ToArray())
+        Assert.Equal("banca.mmnk", macros.ListaMacro(1).MacroFileName)
+        Assert.Equal("https://banca.example/login", macros.ListaMacro(1).URL)
+        Assert.Equal(0L, macros.ListaMacro(1).FileSize)
+        Assert.False(System.IO.File.Exists(Path.Combine(dir, "tb.dat")))
+
+        ' Where the new list cannot be written the old one stays for the next start.
+        Dim altra As String = NewFolder()
+        main.macroFilePath = altra & "\"
+        Directory.CreateDirectory(Path.Combine(altra, "macro.dat"))
+        OldToolbarList(altra, "2468")
+        Dim nonScritte As New CMacroCollection(altra & "\macro.dat", "2468")
+        Assert.True(System.IO.File.Exists(Path.Combine(altra, "tb.dat")))
+    End Sub
+
     <Fact>
     Public Sub AutoLoginPlaysTheStoredRecordingWithItsPauses()
         Dim dir As String = NewFolder()

@@ -143,6 +143,50 @@ Public Class SmartPanelTests
     End Sub
 
     <Fact>
+    Public Sub ListenerLeavesTheBrowserOnQuitBeforeAPageAndOnUninstall()
+        Dim dir As String = SmartPanelUser()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                Dim listeners As IDictionary = CType(GetType(ShellWindowsListener).GetField("m_listeners", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(main.ShellWindowsHandler), IDictionary)
+                ' A window closed before any page completes
+                Dim vuota As New SHDocVw.InternetExplorerClass()
+                Assert.True(listeners.Contains(vuota))
+                vuota.Quit()
+                Assert.False(listeners.Contains(vuota))
+
+                SHDocVw.InternetExplorerClass.Pages(URL) = PAGE
+                Dim ie As New SHDocVw.InternetExplorerClass()
+                ie.Navigate(URL)
+                Dim listener As BrowserListener = CType(listeners(ie), BrowserListener)
+                Dim browser As System.Runtime.InteropServices.UCOMIConnectionPoint = Nothing
+                Dim document As System.Runtime.InteropServices.UCOMIConnectionPoint = Nothing
+                CType(ie, System.Runtime.InteropServices.UCOMIConnectionPointContainer).FindConnectionPoint(GetType(SHDocVw.DWebBrowserEvents2).GUID, browser)
+                CType(ie.Document, System.Runtime.InteropServices.UCOMIConnectionPointContainer).FindConnectionPoint(GetType(mshtml.HTMLDocumentEvents2).GUID, document)
+                ' Every listener of the window has advised a sink on its page.
+                Assert.Contains(listener, CType(browser, mshtml.ConnectionPoint).Sinks())
+                Dim pagina As Integer = CType(document, mshtml.ConnectionPoint).Sinks().Length
+                listener.Uninstall()
+                Assert.DoesNotContain(listener, CType(browser, mshtml.ConnectionPoint).Sinks())
+                Assert.Equal(pagina - 1, CType(document, mshtml.ConnectionPoint).Sinks().Length)
+                ie.Quit()
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PageStateOfAWindowWithoutDocumentIsEmpty()
+        Dim pageLoaded As String = "complete", frameName As String = "login", frameSrc As String = URL
+        IE.IEUrl.GetIEInfo(0, frameName, frameSrc, pageLoaded)
+        Assert.Equal("", pageLoaded)
+        Assert.Equal("", frameName)
+        Assert.Equal("", frameSrc)
+    End Sub
+
+    <Fact>
     Public Sub ToolbarItemTwiceSavesWantTBAndSwitchesItsText()
         Dim dir As String = SmartPanelUser()
         Using server As New StandInServer(), answer As New DialogAnswerer()

@@ -116,7 +116,7 @@ Public Class IEDom
         Dim buffer As New System.Text.StringBuilder(100)
         Dim result As Integer
 
-        result = GetClassName(hWnd, buffer, buffer.MaxCapacity)
+        result = GetClassName(hWnd, buffer, buffer.Capacity)
 
         ' CompareMethod.Text makes the class name match regardless of case.
         Return (StrComp(buffer.ToString(), "Internet Explorer_Server", _

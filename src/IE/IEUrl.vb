@@ -66,6 +66,13 @@ Public Class IEUrl
 
         objDoc = IEDom.IEDOMFromhWnd(hwndIEptr)
 
+        ' IEDOMFromhWnd gives Nothing when the window yields no document: an empty state.
+        If objDoc Is Nothing Then
+            pageLoaded = ""
+            frameSrc = ""
+            frameName = ""
+            Exit Sub
+        End If
         pageLoaded = objDoc.readyState
 
         Try

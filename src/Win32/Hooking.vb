@@ -122,7 +122,7 @@ Class Hooking
                         ByVal hookId As IntPtr, _
                         ByVal code As Int32, _
                         ByVal wParam As Int32, _
-                        ByVal lParam As Int32) As Int32
+                        ByVal lParam As IntPtr) As Int32
     End Function
 
     'We could overload the CallNextHookEx method like this:

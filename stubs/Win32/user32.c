@@ -129,7 +129,7 @@ int32_t UnhookWindowsHookEx(intptr_t hhk)
     return hhk != 0;
 }
 
-int32_t CallNextHookEx(intptr_t hhk, int32_t nCode, int32_t wParam, int32_t lParam)
+int32_t CallNextHookEx(intptr_t hhk, int32_t nCode, int32_t wParam, intptr_t lParam)
 {
     (void)hhk; (void)nCode; (void)wParam; (void)lParam;
     return 0;
