@@ -397,16 +397,16 @@ Partial Public Class CBelleno
             reg = Registry.ClassesRoot.CreateSubKey(strBellenoFile)
             reg.SetValue("", "Belleno")
             subReg = reg.CreateSubKey("shell\open\command")
-            ' %1% expands to the file path, so opening a .mnk file runs the agent's executable
-            ' with that path.
-            subReg.SetValue("", strPath & " %1%")
+            ' %1 expands to the file path, so opening a .mnk file runs the agent's executable
+            ' with that path. Both are quoted, so a path with spaces stays one argument.
+            subReg.SetValue("", """" & strPath & """ ""%1""")
 
             ' The "*" class adds this entry to the shell menu of every file type, not just .mnk
             ' files.
             reg = Registry.ClassesRoot.CreateSubKey("*\shell\belleno")
             reg.SetValue("", main.reg_CrittografiaBelleno.Replace("[Belleno]", main.strProductName))
             subReg = reg.CreateSubKey("command")
-            subReg.SetValue("", strPath & " %1%")
+            subReg.SetValue("", """" & strPath & """ ""%1""")
 
             reg = Nothing
             subReg = Nothing

@@ -459,6 +459,8 @@ Partial Public Class CBelleno
                         MsgBox(frm_Agent_msg_error_register_hotkey, MsgBoxStyle.Critical)
                         SetStatus(False)
                         ShowTrayError(frm_Agent_bln_err_hotkey_title, frm_Agent_bln_err_hotkey_msg)
+                        ' SetStatus(False) has emptied m_hotKeys: no key is added after it.
+                        Exit Sub
 
                 End Select
                 m_hotKeys.Add(aHotKey)
@@ -509,6 +511,7 @@ Partial Public Class CBelleno
                     Case Else
                         MsgBox(frm_Agent_msg_error_register_hotkey, MsgBoxStyle.Critical)
                         SetStatus(False)
+                        Exit Sub
                 End Select
 
                 m_hotKeys.Add(aHotKey)

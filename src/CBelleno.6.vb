@@ -194,6 +194,7 @@ Partial Public Class CBelleno
             End If
 
             If Not customMsg Is Nothing Then
+                customMsg.Dispose()
                 customMsg = Nothing
             End If
         End Sub ' ThreadProc

@@ -277,10 +277,8 @@ Public Class CConfig
     Public Sub New(ByVal pathXML As String)
         Try
             m_pathXML = pathXML
-            If File.Exists("config.xml") Then
-                If LoadOldXML("config.xml") Then
-                    If SaveCryptoXML() Then File.Delete("config.xml")
-                End If
+            If File.Exists("config.xml") AndAlso LoadOldXML("config.xml") Then
+                If SaveCryptoXML() Then File.Delete("config.xml")
             ElseIf Not LoadCryptoConfigData() Then
                 CreateXMLCryptoFile()
                 SaveCryptoXML()
@@ -368,7 +366,7 @@ Public Class CConfig
                     m_iconStyle = CStr(XMLManage.GetValueNode(root, "iconStyle"))
                     m_splitDistance = CStr(XMLManage.GetValueNode(root, "splitDistance"))
                     m_SaveOnSubmit = CBool(CStr(XMLManage.GetValueNode(root, "SaveOnSubmit")))
-                    m_AlertAutoSubmit = True
+                    m_AlertAutoSubmit = CBool(CStr(XMLManage.GetValueNode(root, "ShowAutoSubmitAlert")))
                     m_tbxpos = CInt(CStr(XMLManage.GetValueNode(root, "Xpos")))
                     m_tbypos = CInt(CStr(XMLManage.GetValueNode(root, "Ypos")))
                     Return True

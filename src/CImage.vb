@@ -27,6 +27,8 @@ Public Class CImage
         Catch excp As Exception
             imgRes = CType(rm.GetObject("default", ci), Image)
             Return imgRes
+        Finally
+            rm.ReleaseAllResources()
         End Try
     End Function
 
@@ -48,6 +50,8 @@ Public Class CImage
         Catch excp As Exception
             imgRes = CType(rm.GetObject("default", ci), Image)
             Return imgRes
+        Finally
+            rm.ReleaseAllResources()
         End Try
     End Function
 
@@ -72,6 +76,8 @@ Public Class CImage
             imgRes = CType(rm.GetObject(resName & "_" & pxNumber), Image)
         Catch excp As Exception
             log.Error("#1# Catturata Eccezione: " & excp.Message & vbCrLf & "Sorgente eccezione: " & excp.StackTrace)
+        Finally
+            If Not rm Is Nothing Then rm.ReleaseAllResources()
         End Try
 
         Return imgRes

@@ -128,17 +128,17 @@ Public Class ClasseRidimensionaForm
             Dim size2 As Double = size
 
             If TmpMettoGrassetto Then
-                style = FontStyle.Bold
-            Else
                 If FlagEscludoMettoGrassettoSuButtonsLabels Then
                     If Not TypeOf Ct Is Button And Not TypeOf Ct Is Label Then
-                        style = FontStyle.Regular
-                    Else
                         style = FontStyle.Bold
+                    Else
+                        style = FontStyle.Regular
                     End If
                 Else
-                    style = FontStyle.Regular
+                    style = FontStyle.Bold
                 End If
+            Else
+                style = FontStyle.Regular
             End If
 
             If TmpModificoFont Then

@@ -1135,8 +1135,10 @@ Module main
                         Application.Run(New CBelleno(mnkIcon))
                     End If
                 Else
+                    ' The texts are loaded only in CaricamentoConfigurazione, not yet reached here.
                     ' "[Belleno]" in the language text is a placeholder, replaced by the product
                     ' name from the resources.
+                    CLocalizzazione.LoadLanguage(CLocalizzazione.LetturaLinguaInstallazione(), False)
                     MsgBox(msg_Main_DiskProtected.Replace("[Belleno]", strProductName))
                     log.Fatal("Non è possibile utilizzare Belleno se il disco è protetto da scrittura.")
                 End If
@@ -1336,6 +1338,7 @@ Module main
             If Not regKey Is Nothing Then
 
                 Dim pathDB As String = CType(regKey.GetValue("DBPath"), String)
+                regKey.Close()
 
                 If Not pathDB.Equals("") AndAlso File.Exists("uninstall.bat") Then
 

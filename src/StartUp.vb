@@ -19,7 +19,7 @@ Module StartUp
         End Try
 
         Try
-            ' If this throws, for example on a features file that is too long, the Catch below
+            ' If this throws, for example on a features file that cannot be read, the Catch below
             ' logs #238# and LoadRunOnce is skipped on this start.
             Dim verFeatIsFound As Boolean = ReadNewFeatures()
 
@@ -81,24 +81,29 @@ Module StartUp
             ' apro file in lettura
             Dim FileReaded As System.IO.StreamReader = System.IO.File.OpenText(NewFeatsFilePath)
 
-            ' Room for at most 255 lines plus the Nothing that ends the loop; a 256-line file
-            ' writes index 256 and throws IndexOutOfRangeException.
+            ' Room for 255 lines plus the Nothing that ends the loop; a longer file makes the
+            ' array grow by 256 more each time it is full.
             Dim ArrayTextReaded(255) As String
             Dim ActualRead As String
             Dim LinesNumber As Integer = 0
+            Dim UpdateDone As Boolean
 
-            Do
-                ActualRead = FileReaded.ReadLine
-                ArrayTextReaded(LinesNumber) = ActualRead
-                LinesNumber += 1
-            Loop While Not (ArrayTextReaded(LinesNumber - 1) Is Nothing)
+            Try
+                Do
+                    ActualRead = FileReaded.ReadLine
+                    If LinesNumber > ArrayTextReaded.GetUpperBound(0) Then ReDim Preserve ArrayTextReaded(LinesNumber + 255)
+                    ArrayTextReaded(LinesNumber) = ActualRead
+                    LinesNumber += 1
+                Loop While Not (ArrayTextReaded(LinesNumber - 1) Is Nothing)
 
-            ' After the loop LinesNumber is the line count plus one: a 5-line file gives 6 and
-            ' passes 5.
-            Dim UpdateDone As Boolean = DisplayInfo(ArrayTextReaded, LinesNumber - 1, NewFeatsFilePath)
-            ' The reader must be closed before the Move below, since the file cannot be moved
-            ' while it is still open.
-            FileReaded.Close()
+                ' After the loop LinesNumber is the line count plus one: a 5-line file gives 6 and
+                ' passes 5.
+                UpdateDone = DisplayInfo(ArrayTextReaded, LinesNumber - 1, NewFeatsFilePath)
+            Finally
+                ' The reader must be closed before the Move below, since the file cannot be moved
+                ' while it is still open; it is closed when the reading or the dialog throws too.
+                FileReaded.Close()
+            End Try
             If UpdateDone Then
                 ' se l'aggiornamento è avvenuto, sposto il file New nel file Old
 
@@ -193,12 +198,13 @@ Module StartUp
                         System.IO.File.Copy(Application.StartupPath & "\" & fname, entries(y).FullName & "\" & fname, True)
                         System.IO.File.Copy(Application.StartupPath & "\Microsoft.Web.Services2.dll", entries(y).FullName & "\Microsoft.Web.Services2.dll", True)
                     Next
+                    ' Removing the startup copy once every subfolder has one makes distribution
+                    ' happen once; later starts return 3 unless a helper still runs below. After a
+                    ' failed copy it stays, and the next start distributes it again.
+                    System.IO.File.Delete(Application.StartupPath & "\" & fname)
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
-                ' Removing the startup copy makes distribution happen once; later starts return 3
-                ' unless a helper still runs below.
-                System.IO.File.Delete(Application.StartupPath & "\" & fname)
             End If
         Else
             log.Debug("--debug msg 1--")
@@ -229,7 +235,9 @@ Module StartUp
                         myProcess.StartInfo.CreateNoWindow = False
                         myProcess.Start()
                         ' Startup waits here until the helper exits, and its exit code replaces -1
-                        ' or 3.
+                        ' or 3. Its output is read to the end first, or a helper that writes more
+                        ' than the pipe holds would block and never exit.
+                        myProcess.StandardOutput.ReadToEnd()
                         myProcess.WaitForExit()
                         LoadRunOnce = myProcess.ExitCode
                         ' Deleting the helper afterwards keeps it to a single run; File.Delete

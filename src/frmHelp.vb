@@ -113,6 +113,7 @@ Public Class frmHelp
         Catch ex As Exception
             log.Error("#261a# Catturata eccezione: " + ex.ToString() + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
         Finally
+            If Not p Is Nothing Then p.Dispose()
             p = Nothing
             psi = Nothing
         End Try
@@ -144,6 +145,7 @@ Public Class frmHelp
         Catch ex As Exception
             log.Error("#262a# Catturata eccezione: " + ex.ToString() + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
         Finally
+            If Not p Is Nothing Then p.Dispose()
             p = Nothing
             psi = Nothing
         End Try
@@ -175,6 +177,7 @@ Public Class frmHelp
         Catch ex As Exception
             log.Error("#263a# Catturata eccezione: " + ex.ToString() + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
         Finally
+            If Not p Is Nothing Then p.Dispose()
             p = Nothing
             psi = Nothing
         End Try

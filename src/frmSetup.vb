@@ -151,10 +151,10 @@ Public Class frmSetup
 
     Private Sub btnPin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPin.Click
         If txtPin.Text <> "" Then
-            ' The entry is in seconds and must lie strictly between 2.999 and 2147483.647. The
-            ' smallest whole entry is 3, stored as 3000 ms. The upper bound keeps the millisecond
-            ' value within Int32.
-            If (DEFAULT_MIN_PIN_TIMEOUT / 1000) < CInt(txtPin.Text) And CInt(txtPin.Text) < (2147483647 / 1000) Then
+            ' The entry is a number of seconds and must lie strictly between 2.999 and
+            ' 2147483.647. The smallest whole entry is 3, stored as 3000 ms. The upper bound keeps
+            ' the millisecond value within Int32; a longer or pasted non-numeric entry is refused.
+            If IsNumeric(txtPin.Text) AndAlso ((DEFAULT_MIN_PIN_TIMEOUT / 1000) < CDbl(txtPin.Text) And CDbl(txtPin.Text) < (2147483647 / 1000)) Then
                 configMnk.PinTimeOut = CInt((CDbl(txtPin.Text) * 1000))
                 txtPin.ForeColor = Color.Green
                 btnClose.Enabled = True
@@ -166,7 +166,8 @@ Public Class frmSetup
 
     Private Sub btnActiveMonitor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnActiveMonitor.Click
         If txtAMTimeout.Text <> "" Then
-            If (CInt(Integer.MinValue) < CInt(txtAMTimeout.Text) < Integer.MaxValue) And CInt(txtAMTimeout.Text) <> 0 Then
+            ' The entry must be a number that fits in an Integer and is not 0.
+            If IsNumeric(txtAMTimeout.Text) AndAlso ((Integer.MinValue < CDbl(txtAMTimeout.Text) And CDbl(txtAMTimeout.Text) < Integer.MaxValue) And CDbl(txtAMTimeout.Text) <> 0) Then
                 configMnk.ActiveMonitorTimeOut = CInt(txtAMTimeout.Text)
                 txtAMTimeout.ForeColor = Color.Green
                 btnClose.Enabled = True
@@ -271,6 +272,7 @@ Public Class frmSetup
                 If Not regkSoftomate Is Nothing Then
                     strLanguage = configMnk.CurrentLanguage
                     regkSoftomate.SetValue("language", strLanguage)
+                    regkSoftomate.Close()
                 End If
 
                 ' The strings are reloaded before Localize so that the labels take the new

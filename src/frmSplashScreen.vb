@@ -54,9 +54,10 @@ Public Class frmSplashScreen
                 ' rectangle one pixel high. The For loop then steps past the transparent pixel
                 ' that ended the run. For example, a row of transparent, solid, solid,
                 ' transparent, solid gives rectangles at X 1 with width 2 and at X 4 with width 1.
+                ' The ARGB values are compared, so a named colour such as Color.White matches too.
                 While X < width AndAlso _
-                    bitmap.GetPixel(X, Y) <> _
-                    transparencyColor
+                    bitmap.GetPixel(X, Y).ToArgb() <> _
+                    transparencyColor.ToArgb()
                     X += 1
                 End While
 
@@ -143,6 +144,8 @@ ByVal transparencyColor As Color)
         End If
 
         gr.DrawImage(bmpBuffer, 0, 0)
+        g.Dispose()
+        bmpBuffer.Dispose()
 
     End Sub
 

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports Microsoft.Win32
 Imports Xunit
 
 Public Class AgentTests
@@ -54,6 +55,98 @@ Public Class AgentTests
     End Sub
 
     <Fact>
+    Public Sub FileOpenCommandsQuoteTheProgramAndTheFile()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim agent As CBelleno = NewAgent(NewFolder())
+            Try
+                Dim command As String = """" & Application.StartupPath & "\belleno.exe"" ""%1"""
+                Assert.Equal(command, Registry.ClassesRoot.OpenSubKey("MnkFile\shell\open\command").GetValue(""))
+                Assert.Equal(command, Registry.ClassesRoot.OpenSubKey("*\shell\belleno\command").GetValue(""))
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SplashShapeLeavesOutANamedTransparencyColour()
+        Using image As New Drawing.Bitmap(4, 4), splash As New frmSplashScreen()
+            Using g As Drawing.Graphics = Drawing.Graphics.FromImage(image)
+                g.Clear(Drawing.Color.White)
+            End Using
+            image.SetPixel(1, 2, Drawing.Color.Red)
+            splash.SetBackgroundBitmap(image, Drawing.Color.White)
+            Assert.True(splash.Region.IsVisible(1, 2))
+            Assert.False(splash.Region.IsVisible(0, 0))
+            Assert.False(splash.Region.IsVisible(2, 2))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The start's last step (StartUp.CompleteUpdate) with the settings of a new folder.
+    ''' </summary>
+    Private Shared Sub CompleteUpdate()
+        main.configMnk = New CConfig(Path.Combine(NewFolder(), "config.dat"))
+        CLocalizzazione.LoadLanguage("italian", False)
+        main.mnkCertificato = New Belleno.Security.Certificato()
+        StartUp.CompleteUpdate()
+    End Sub
+
+    <Fact>
+    Public Sub NewFeaturesLongerThan255LinesAreShownOnce()
+        Dim newFeats As String = Path.Combine(Application.StartupPath, "Manuals\NewFeats_it.txt")
+        Dim oldFeats As String = Path.Combine(Application.StartupPath, "Manuals\OldFeats_it.txt")
+        Dim lines As New List(Of String) From {"Novità della versione"}
+        For i As Integer = 1 To 298
+            lines.Add("Riga " & i)
+        Next
+        lines.Add("Buon lavoro")
+        File.WriteAllLines(newFeats, lines)
+        Using answer As New DialogAnswerer()
+            Dim body As String = ""
+            answer.CustomFor = GetType(frmNewFeatures)
+            answer.Custom = Function(f As Form)
+                                If Not TypeOf f Is frmNewFeatures Then Return False
+                                Dim news As frmNewFeatures = CType(f, frmNewFeatures)
+                                body = news.txtBody.Text
+                                news.chkVisualizza.Checked = True
+                                news.btnOk.PerformClick()
+                                Return True
+                            End Function
+            Try
+                CompleteUpdate()
+                Assert.Contains("Riga 1" & vbCrLf, body)
+                Assert.Contains("Riga 298", body)
+                Assert.False(File.Exists(newFeats))
+                Assert.True(File.Exists(oldFeats))
+            Finally
+                File.Delete(newFeats)
+                File.Delete(oldFeats)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HelperStaysForTheNextStartWhenACopyOfItFails()
+        Dim helper As String = Path.Combine(Application.StartupPath, "RunOnce115.exe")
+        Dim inUse As String = Path.Combine(Application.StartupPath, "macros\in-uso")
+        Directory.CreateDirectory(inUse)
+        File.WriteAllText(helper, "aggiornamento")
+        File.WriteAllText(Path.Combine(inUse, "RunOnce115.exe"), "copia precedente")
+        Try
+            Using answer As New DialogAnswerer(), held As New FileStream(Path.Combine(inUse, "RunOnce115.exe"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                CompleteUpdate()
+                Assert.Equal(1, answer.Seen.Count)
+            End Using
+            Assert.True(File.Exists(helper))
+        Finally
+            File.Delete(helper)
+            Directory.Delete(inUse, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DisableAndEnableSwitchTheAgent()
         Using server As New StandInServer(), answer As New DialogAnswerer()
             answer.NewPin = "2468"
@@ -101,6 +194,47 @@ Public Class AgentTests
                 Assert.Equal(2500, saved.ActiveMonitorTimeOut)
                 Assert.Equal("english", saved.CurrentLanguage)
                 Assert.Equal(main.frm_Agent_mnu_Setup, MenuItem(agent, "m_mnuSetup").Text)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SetupRefusesTimeoutsTooLongOrNotNumbers()
+        Dim dir As String = NewFolder()
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = "2468"
+            Dim failure As Exception = Nothing
+            Dim colours As New List(Of Drawing.Color)
+            answer.CustomFor = GetType(frmSetup)
+            answer.Custom = Function(f As Form)
+                                If Not TypeOf f Is frmSetup Then Return False
+                                Dim setup As frmSetup = CType(f, frmSetup)
+                                Try
+                                    setup.txtPin.Text = "99999999999"
+                                    setup.btnPin.PerformClick()
+                                    colours.Add(setup.txtPin.ForeColor)
+                                    setup.txtPin.Text = "3 minuti"
+                                    setup.btnPin.PerformClick()
+                                    colours.Add(setup.txtPin.ForeColor)
+                                    setup.txtAMTimeout.Text = "99999999999"
+                                    setup.btnActiveMonitor.PerformClick()
+                                    colours.Add(setup.txtAMTimeout.ForeColor)
+                                Catch ex As Exception
+                                    failure = ex
+                                End Try
+                                setup.btnClose.PerformClick()
+                                Return True
+                            End Function
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                MenuItem(agent, "m_mnuSetup").PerformClick()
+                Assert.Null(failure)
+                Assert.Equal({Drawing.Color.Red, Drawing.Color.Red, Drawing.Color.Red}, colours)
+                Dim saved As New CConfig(Path.Combine(dir, "config.dat"))
+                Assert.Equal(10000, saved.PinTimeOut)
+                Assert.Equal(1500, saved.ActiveMonitorTimeOut)
             Finally
                 StopAgent(agent)
             End Try

@@ -106,8 +106,9 @@ Public Class WindowsController
         ' Checked first, so a missing export surfaces as PlatformNotSupportedException rather than
         ' an entry-point failure at call time.
         If Not CheckEntryPoint("powrprof.dll", "SetSuspendState") Then Throw New PlatformNotSupportedException("The SetSuspendState method is not supported on this system!")
-        ' The third argument 0 keeps wake events enabled.
-        SetSuspendState(CInt(IIf(hibernate, 1, 0)), CInt(IIf(force, 1, 0)), 0)
+        ' The third argument 0 keeps wake events enabled. Zero means the system refused, as in
+        ' ExitWindows.
+        If SetSuspendState(CInt(IIf(hibernate, 1, 0)), CInt(IIf(force, 1, 0)), 0) = 0 Then Throw New PrivilegeException(FormatError(Marshal.GetLastWin32Error()))
     End Sub
 
 #End Region
