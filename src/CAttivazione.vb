@@ -107,17 +107,17 @@ Public Class CAttivazione
                                 '***Installiamo il certificato su Mobile
                                 If CMobile.InstallaCertificato(crt.byteCert, m_utente.user.Substring(m_utente.user.Length - 5) & ".mcert") = True Then
 
-                                    ' Returns 2 even when no certificate is found. In that
-                                    ' case main.mnkCertificato keeps whatever it held before
-                                    ' and is still sent to CompletaAttivazione.
+                                    ' Without a certificate found after the install the
+                                    ' result is -9, as on the token, and nothing is completed.
                                     Dim mnkCert As Microsoft.Web.Services2.Security.X509.X509CertificateCollection = Belleno.Security.Certificates.GetBellenoCertificates
                                     If mnkCert.Count > 0 Then
                                         main.mnkCertificato = New Security.Certificato(mnkCert(0))
                                         main.mnkCertificato.VersioneBelleno = Security.Certificato.VERSIONE_BELLENO.MOBILE
+                                        oper = True
+                                        Attiva = 2
+                                    Else
+                                        Attiva = -9
                                     End If
-
-                                    oper = True
-                                    Attiva = 2
                                 Else
                                     Attiva = -9
                                 End If
@@ -220,7 +220,6 @@ Public Class CAttivazione
                         '*********************
                         If (oper = True) Then
 
-                            autoEnr.CompletaAttivazione(provisionigID, main.mnkCertificato("-"))
                             Dim int3 As Integer = autoEnr.CompletaAttivazione(provisionigID, main.mnkCertificato("-"))
                             ' Only -1 changes the outcome, to -7. Any other result keeps 0 or
                             ' 2.

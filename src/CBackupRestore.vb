@@ -696,10 +696,15 @@ Public Class CBackupRestore
                     log.Info("Termine restore sequenze, res: " & res.iEsito.ToString)
                     Select Case res.iEsito
                         Case 0
-                            ' Files are moved only if emptying the live folder returned 0. The
-                            ' in-memory list below is replaced either way.
+                            ' Files are moved only if emptying the live folder returned 0. When
+                            ' either step fails the in-memory list stays as it is and the result
+                            ' is -1.
                             retDele = IO.Directory.DeleteAllFileInDir(Me.m_pathBackupRestore)
-                            If retDele.Equals(0) Then IO.File.MoveFiles(Me.m_restoreFilePath, Me.m_pathBackupRestore)
+                            If retDele.Equals(0) Then retDele = IO.File.MoveFiles(Me.m_restoreFilePath, Me.m_pathBackupRestore)
+                            If Not retDele.Equals(0) Then
+                                res.iEsito = -1
+                                Exit Select
+                            End If
                             ' Aggiorno l'elenco delle macro con quelle recuperate
                             main.macros.Clear()
                             For idxMacro = 0 To macros.NumeroMacro - 1
@@ -812,8 +817,10 @@ Public Class CBackupRestore
 
 
                             Dim macroString As String = ""
-                            iRes = IO.File.FileToString(macroString, destSave.Substring(0, destSave.Length - 3) & "dec")
-                            iRes = Cryptography.Utility.EncStringInFile(macroString, destSave.Substring(0, destSave.Length - 3) & "mdat", mnkCertificato.EncryptedKey(myCPin.PIN))
+                            If iRes = 0 Then iRes = IO.File.FileToString(macroString, destSave.Substring(0, destSave.Length - 3) & "dec")
+                            If iRes = 0 Then iRes = Cryptography.Utility.EncStringInFile(macroString, destSave.Substring(0, destSave.Length - 3) & "mdat", mnkCertificato.EncryptedKey(myCPin.PIN))
+                            ' An identity that does not come over stops the restore, as a wrong PIN does.
+                            If iRes <> 0 Then res.iEsito = -17
 
                             System.IO.File.Delete(destSave.Substring(0, destSave.Length - 3) & "dec")
                         Else
@@ -841,16 +848,20 @@ Public Class CBackupRestore
             pb.Refresh()
 
             If res.iEsito = 0 Then
-                IO.Directory.DeleteAllFileInDir(Me.m_pathBackupRestore)
-                IO.File.MoveFiles(Me.m_restoreFilePath, Me.m_pathBackupRestore)
+                ' When emptying the macros folder or the move fails, the result is -1 and the
+                ' shared collection is left as it is.
+                If IO.Directory.DeleteAllFileInDir(Me.m_pathBackupRestore) <> 0 OrElse _
+                   IO.File.MoveFiles(Me.m_restoreFilePath, Me.m_pathBackupRestore) <> 0 Then
+                    res.iEsito = -1
+                Else
+                    ' The shared collection is reopened on the restored macro.dat with the PIN, so it
+                    ' reflects the new files.
+                    macros.Dispose()
+                    macros = Nothing
+                    macros = New CMacroCollection(Me.m_pathBackupRestore & "macro.dat", myCPin.PIN)
 
-                ' The shared collection is reopened on the restored macro.dat with the PIN, so it
-                ' reflects the new files.
-                macros.Dispose()
-                macros = Nothing
-                macros = New CMacroCollection(Me.m_pathBackupRestore & "macro.dat", myCPin.PIN)
-
-                res.iEsito = 0
+                    res.iEsito = 0
+                End If
             End If
         Catch ex As Exception
 
@@ -1094,10 +1105,10 @@ Public Class CBackupRestore
             If syncService.RecuperoInfoBackup(datiCertificato, infoBackup) Then
                 numeroSequenzeInBackup = CInt(infoBackup(0))
                 dataUltimoBackup = CDate(infoBackup(1))
+                res.iEsito = 0
             Else
                 res.iEsito = -3
             End If
-            res.iEsito = 0
         Catch ex As Exception
             res.iEsito = -1
             res.strNomeFunzione = "GetInfo"
@@ -1329,8 +1340,10 @@ Public Class CBackupRestore
                                                  Crypter.CryptAlgorithms.Rijndael)
 
                                 Dim macroString As String = ""
-                                iRes = IO.File.FileToString(macroString, destSave.Substring(0, destSave.Length - 3) & "dec")
-                                iRes = Cryptography.Utility.EncStringInFile(macroString, destSave.Substring(0, destSave.Length - 3) & "mdat", mnkCertificato.EncryptedKey(myCPin.PIN))
+                                If iRes = 0 Then iRes = IO.File.FileToString(macroString, destSave.Substring(0, destSave.Length - 3) & "dec")
+                                If iRes = 0 Then iRes = Cryptography.Utility.EncStringInFile(macroString, destSave.Substring(0, destSave.Length - 3) & "mdat", mnkCertificato.EncryptedKey(myCPin.PIN))
+                                ' An identity that does not come over stops the restore, as a wrong PIN does.
+                                If iRes <> 0 Then res.iEsito = -17
 
                                 System.IO.File.Delete(destSave.Substring(0, destSave.Length - 3) & "dec")
                             Else

@@ -345,6 +345,7 @@ Partial Public Class CBelleno
             Case APP_ERR_CODE.APP_ERR_RECORD_NOT_FOUND, APP_ERR_CODE.APP_ERR_IMPORT
                 Dim szMSG As String = main.frm_ProductKey_DataNotFound
                 szMSG = szMSG & "( " & main.frm_Agent_msg_Attivazione_NumberException & (nResult * -10).ToString & ")"
+                MsgBox(szMSG)
             Case APP_ERR_CODE.APP_ERR_TOKEN_NOT_INSERT
                 Dim szMSG As String = main.frm_Agent_msg_Attivazione_TokenNotInsert.Replace("[Belleno]", main.strProductName)
                 szMSG = szMSG & "( " & main.frm_Agent_msg_Attivazione_NumberException & (nResult * -10).ToString & ")"
@@ -358,6 +359,7 @@ Partial Public Class CBelleno
                 Dim szMSG As String = main.frm_Agent_msg_Attivazione_TokenFull.Replace("[Belleno]", main.strProductName)
                 szMSG = szMSG & Chr(13) & Chr(10) & main.frm_Agent_msg_Attivazione_StartInit
                 szMSG = szMSG & "( " & main.frm_Agent_msg_Attivazione_NumberException & (nResult * -10).ToString & ")"
+                MsgBox(szMSG)
             Case APP_ERR_CODE.APP_ERR_CODE_NOT_ACTIVED
                 Dim szMSG As String = main.frm_Agent_msg_Attivazione_CodeNotActivated
                 szMSG = szMSG & "( " & main.frm_Agent_msg_Attivazione_NumberException & (nResult * -10).ToString & ")"

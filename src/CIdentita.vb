@@ -72,9 +72,11 @@ Public Class CIdentita
                     '*** decripto il file DAT e lo converto come nome
                     ris = mySecurity.DecFile(main.mnkCertificato(""), m_pathDat.Substring(0, m_pathDat.Length - 4) & "dat", m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec", Crypter.CryptAlgorithms.Rijndael)
                     '*** leggo il file DEC
-                    ris = Belleno.IO.File.FileToString(xmlDAT, m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec")
+                    If ris = 0 Then ris = Belleno.IO.File.FileToString(xmlDAT, m_pathDat.Substring(0, m_pathDat.Length - 4) & "dec")
                     '*** lo ricripto come file nuovo
-                    Utility.EncStringInFile(xmlDAT, m_pathDat, main.mnkCertificato.EncryptedKey(main.myCPin.PIN))
+                    If ris = 0 Then ris = Utility.EncStringInFile(xmlDAT, m_pathDat, main.mnkCertificato.EncryptedKey(main.myCPin.PIN))
+                    ' A step that fails keeps identita.dat and returns False.
+                    If ris <> 0 Then Return False
                     '*** cancello i vecchi file
                     File.Delete(m_pathDat.Substring(0, m_pathDat.Length - 4) & "dat")
                     ' If any earlier step throws, the catch returns False and identita.dat and

@@ -453,7 +453,13 @@ Public Class frmProductKey
             thrwaiting = New Threading.Thread(AddressOf msgBox.ThreadProc)
             thrwaiting.Name = "CustomMsg"
             thrwaiting.Start()
-            Dim recupera As Integer = ws.InviaCLfromChache(txtEmail.Text, CLocalizzazione.RecuperaCodiceLingua(configMnk.CurrentLanguage), CStr(idPartner), strProductName)
+            ' A call that throws, e.g. with the server out of reach, counts as an unexpected error.
+            Dim recupera As Integer
+            Try
+                recupera = ws.InviaCLfromChache(txtEmail.Text, CLocalizzazione.RecuperaCodiceLingua(configMnk.CurrentLanguage), CStr(idPartner), strProductName)
+            Catch ex As Exception
+                recupera = ws.EmailCL.ErroreImprevisto
+            End Try
 
             Select Case recupera
                 Case ws.EmailCL.Errore
@@ -511,6 +517,7 @@ Public Class frmProductKey
         Dim frmreg As New frmRegister
         Me.Hide()
         frmreg.ShowDialog()
+        frmreg.Dispose()
         ' ChiudiForm is set only after the registration dialog returns, so this close skips the
         ' trial confirmation.
         ChiudiForm = True

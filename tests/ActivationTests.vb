@@ -60,6 +60,45 @@ Public Class ActivationTests
     End Sub
 
     <Fact>
+    Public Sub ProductKeyRecoveryWithTheServerOutOfReachShowsTheProblem()
+        Configure()
+        Using server As New StandInServer()
+            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            probe.Start()
+            Dim closed As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+            probe.Stop()
+            Global.Belleno.My.MySettings.Default("Belleno_ws_ProvisioningBelleno_Attivazione") = "http://127.0.0.1:" & closed & "/"
+            ' The messages run on threads of their own; the one with OK enabled is answered (the
+            ' waiting message's thread is stopped by the program, so it is left alone).
+            Dim shown As String = ""
+            Dim answer As New Threading.Thread(Sub()
+                                                   Do While shown = ""
+                                                       Try
+                                                           For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                                               Dim msg As frmCustomMessage = TryCast(f, frmCustomMessage)
+                                                               If msg IsNot Nothing AndAlso msg.btnOk.Enabled Then
+                                                                   shown = msg.lblDescription.Text
+                                                                   msg.Invoke(New Action(AddressOf msg.btnOk.PerformClick))
+                                                               End If
+                                                           Next
+                                                       Catch ex As InvalidOperationException
+                                                       End Try
+                                                       Threading.Thread.Sleep(100)
+                                                   Loop
+                                               End Sub)
+            answer.IsBackground = True
+            answer.Start()
+            Using frm As New frmProductKey("AB123-CD456", "mario@example.com")
+                frm.Show()
+                frm.txtEmail.Text = "mario@example.com"
+                frm.btnDownloadCertificato.Enabled = True
+                frm.btnDownloadCertificato.PerformClick()
+            End Using
+            Assert.Equal(main.frm_CryptFile_Problem, shown)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UpdateServerAnswersTheNewestFileOfTheEdition()
         Using server As New StandInServer()
             Dim updater As New wsUpdater.Updater()

@@ -194,6 +194,37 @@ Public Class BackupTests
     End Sub
 
     <Fact>
+    Public Sub RestoreFromAnOldFolderWhoseIdentityDoesNotDecryptKeepsTheIdentity()
+        Dim dir As String = NewFolder()
+        Dim saved As String = Path.Combine(NewFolder(), "Backup Belleno")
+        Directory.CreateDirectory(saved)
+        Using server As New StandInServer(), answer As New DialogAnswerer()
+            answer.NewPin = PIN
+            answer.Pin = PIN
+            Dim agent As CBelleno = NewAgent(dir)
+            Try
+                AddMacros(dir)
+                ' A backup of an older version made before the PIN was changed: the list plain, the
+                ' identity in the old format with the PIN of then.
+                File.Copy(Path.Combine(dir, "macro.dat"), Path.Combine(saved, "macro.dat"))
+                Dim chiaro As String = Path.Combine(NewFolder(), "identita.xml")
+                File.WriteAllText(chiaro, IDENTITA)
+                Assert.Equal(0, mySecurity.EncFile("1357", chiaro, Path.Combine(saved, "identita.dat"), Crypter.CryptAlgorithms.Rijndael))
+                Dim seen As New List(Of String)
+                Steps(answer, Choose(True), PickFolder(saved), Confirm(seen))
+                MenuItem(agent, "m_mnuRestore").PerformClick()
+
+                Dim text As String = ""
+                Assert.Equal(0, Belleno.Cryptography.Utility.DecFileInString(text, Path.Combine(dir, "identita.mdat"), main.mnkCertificato.EncryptedKey(PIN)))
+                Assert.Equal(IDENTITA, text)
+                Assert.Equal(2, main.macros.NumeroMacro)
+            Finally
+                StopAgent(agent)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RestoreWhenTheServerHasNoBackupKeepsTheMacros()
         Dim dir As String = NewFolder()
         Using server As New StandInServer(), answer As New DialogAnswerer()

@@ -201,4 +201,25 @@ Public Class MainWindowTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OldIdentityFileIsMigratedAndADamagedOneIsKept()
+        Dim dir As String = Prepara()
+        Dim vecchio As String = Path.Combine(dir, "identita.dat")
+        Dim chiaro As String = Path.Combine(dir, "identita.xml")
+        File.WriteAllText(chiaro, "<NewDataSet><Persona><Column1>Mario</Column1></Persona></NewDataSet>")
+        Assert.Equal(0, mySecurity.EncFile(main.mnkCertificato(""), chiaro, vecchio, Crypter.CryptAlgorithms.Rijndael))
+        Dim letta As New CIdentita(dir & "\")
+        Assert.True(letta.LeggiDati())
+        Assert.Equal("Mario", letta.Dati.Tables("Persona").Rows(0)(0))
+        Assert.False(File.Exists(vecchio))
+
+        ' An old file that does not decrypt (its end is missing) stays where it is.
+        File.Delete(Path.Combine(dir, "identita.mdat"))
+        mySecurity.EncFile(main.mnkCertificato(""), chiaro, vecchio, Crypter.CryptAlgorithms.Rijndael)
+        Dim dati As Byte() = File.ReadAllBytes(vecchio)
+        File.WriteAllBytes(vecchio, dati.Take(dati.Length - 5).ToArray())
+        Assert.False(New CIdentita(dir & "\").LeggiDati())
+        Assert.Equal(dati.Length - 5, New FileInfo(vecchio).Length)
+    End Sub
+
 End Class

@@ -61,6 +61,8 @@ Public Class File
             fileStream.Close()
         Catch ex As Exception
             log.Error("#2# Catturata eccezione: " + ex.Message + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
+        Finally
+            If Not fileStream Is Nothing Then fileStream.Close()
         End Try
 
         ' On failure the method returns Nothing.
@@ -80,6 +82,8 @@ Public Class File
         Catch ex As Exception
             log.Error("#3# Catturata eccezione: " + ex.Message + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
             Return -1
+        Finally
+            If Not fileStream Is Nothing Then fileStream.Close()
         End Try
 
     End Function
@@ -97,6 +101,8 @@ Public Class File
         Catch ex As Exception
             log.Error("#4# Catturata eccezione: " + ex.Message + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
             Return -1
+        Finally
+            If Not w Is Nothing Then w.Close()
         End Try
 
     End Function
@@ -117,6 +123,8 @@ Public Class File
         Catch ex As Exception
             log.Error("#5# Catturata eccezione: " + ex.Message + vbCrLf + "Sorgente eccezione: " + ex.StackTrace)
             Return -1
+        Finally
+            If Not r Is Nothing Then r.Close()
         End Try
 
     End Function
