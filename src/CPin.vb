@@ -245,7 +245,7 @@ Public Class CPin
 
                         'ATTENZIONE CON Outlook2007 c'è un problema che non riesce più ad andare nella finestra di 
                         'appartenenza (Outlook per l'appunto)
-                        Dim outlookHwnd As IntPtr = CType(CInt(nOutlookHwnd), IntPtr)
+                        Dim outlookHwnd As IntPtr = CType(nOutlookHwnd, IntPtr)
 
                         Dim nRet As Integer = CInt(Utility.ForceForegroundWindow(outlookHwnd))
 

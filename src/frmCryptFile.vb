@@ -33,7 +33,7 @@ Partial Public Class frmCryptFile
                 btnCrypt.Text = frm_CryptFile_Crittografa
             End If
 
-            txtFile.Text = strFile.ToString
+            txtFile.Text = strFile
 
             btnCrypt.Enabled = True
             ' A disabled choose button marks the form as opened for one file. btnCrypt_Click then
