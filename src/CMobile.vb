@@ -130,10 +130,9 @@ Public Class CMobile
                 Directory.CreateDirectory(path)
             End If
 
-            Dim t = Utility.EncByteInFile(certificato, path & nomeFile, pwd)
             ' The certificate is sent to the token only after its encrypted copy was written with
             ' result 0.
-            If t.Equals(0) Then
+            If Utility.EncByteInFile(certificato, path & nomeFile, pwd).Equals(0) Then
                 m = Certificates.InvioCertificatoDLL(certificato, PWD_STANDARD_CERTIFICATO.ToCharArray())
 
                 Select Case m

@@ -24,9 +24,7 @@ Namespace BellenoUtility
         ''' value, including Nothing, falls through to sGina.dll.
         ''' </summary>
         Shared Function ReadTokenInfo(ByVal pin() As Char, ByRef tokenInfoSize As Integer) As IntPtr
-            Dim sys As String
-            sys = Sistema.Utility.VersioneWindows
-            If sys = "Vista" Then
+            If Sistema.Utility.VersioneWindows = "Vista" Then
                 Return ReadTokenInfo_Vista(pin, tokenInfoSize)
             Else
                 Return ReadTokenInfo_XP(pin, tokenInfoSize)
@@ -43,9 +41,7 @@ Namespace BellenoUtility
         ''' same library.
         ''' </summary>
         Shared Function WriteTokenInfo(ByVal pin() As Char, ByVal tokenInfo() As Char, ByVal TokenInfoSize As Integer) As Integer
-            Dim sys As String
-            sys = Sistema.Utility.VersioneWindows
-            If sys = "Vista" Then
+            If Sistema.Utility.VersioneWindows = "Vista" Then
                 Return WriteTokenInfo_Vista(pin, tokenInfo, TokenInfoSize)
             Else
                 Return WriteTokenInfo_XP(pin, tokenInfo, TokenInfoSize)

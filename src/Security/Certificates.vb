@@ -223,9 +223,7 @@ Namespace Security
 
                 ' The library reads the password up to a NUL (it has no length for it), and a Char()
                 ' is passed without one: it is added here.
-                Dim esitoImportazioneCertificato As Integer = BellenoUtility.ImportCertificate.ImportPerCertBlob(byteCert, byteCert.Length, (New String(pwd) & ControlChars.NullChar).ToCharArray())
-
-                Return esitoImportazioneCertificato
+                Return BellenoUtility.ImportCertificate.ImportPerCertBlob(byteCert, byteCert.Length, (New String(pwd) & ControlChars.NullChar).ToCharArray())
 
             Catch ex As Exception
                 log.Error("#2# Catturata eccezione: " & ex.Message & vbNewLine & "Sorgente eccezione: " & ex.StackTrace)

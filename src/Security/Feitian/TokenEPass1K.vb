@@ -85,8 +85,7 @@ Namespace Security.Feitian
         End Sub
 
         Public Shared Sub Formatta()
-            Dim urlInitToken As String = main.strInitTokenUrl
-            Belleno.IE.IEUtility.ApriBrowser(urlInitToken)
+            Belleno.IE.IEUtility.ApriBrowser(main.strInitTokenUrl)
         End Sub
 
         ''' <summary>
@@ -529,9 +528,8 @@ Exit_Function:
         ''' </summary>
         Private Function ConvertErrorCode() As Byte
             Dim hexCode As String = Hex(Err.Number)
-            Dim ResultCode As String = Right(hexCode, 2)
 
-            Return Val("&H" & ResultCode)
+            Return Val("&H" & Right(hexCode, 2))
 
         End Function
 
