@@ -180,7 +180,6 @@ Exit_Function:
 
             Dim esitoRitorno As Long
             Dim esito As Boolean
-            Dim myFlg As Boolean = False
 
             ' COM failures set Err instead of throwing, and ConvertErrorCode reads the result from
             ' Err.Number.
@@ -256,7 +255,6 @@ Exit_Function:
                 Dim lsDummy As String = ""
 
                 Dim esitoRitorno As Long
-                Dim myFlg As Boolean = False
 
                 On Error Resume Next
 
