@@ -75,16 +75,16 @@ Public Class CPin
                 Dim ris As Integer = ChangePin(DEFAULT_PIN, True)
 
                 If ris = 0 Then
-                    Return 0
+                    Return PIN_OK
                 ElseIf ris = -1 OrElse ris = -2 OrElse ris = -3 OrElse ris = -100 Then
-                    Return -100
+                    Return PIN_WRONG
                 End If
 
             End If
 
         Catch ex As Exception
             log.Error("#1# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
-            Return -1
+            Return PIN_NOTDEF
 
         End Try
     End Function
@@ -93,7 +93,7 @@ Public Class CPin
     'continuare l'esecuzione, non posso continuare a fare nulla nell'applicazione mentre Outlook aspetta il pin!
     Public Function CheckPinWithoutThread(Optional ByVal title As String = "") As Integer
         If (Not (Reset) AndAlso Not (m_actualPin.Equals(""))) Then
-            Return 0
+            Return PIN_OK
         End If
 
         Dim res As DialogResult
@@ -115,7 +115,7 @@ Public Class CPin
                         m_actualPin = strtempPin
                         m_reset = False
                         SetRetryLeft()
-                        CheckPinWithoutThread = 0
+                        CheckPinWithoutThread = PIN_OK
                     Else
                         ' Il PIN è errato
                         m_reset = True
@@ -142,10 +142,10 @@ Public Class CPin
                                 End If
                             End If
                         End If
-                        CheckPinWithoutThread = -2
+                        CheckPinWithoutThread = PIN_ESCAPE
                     End If
                 Else
-                    CheckPinWithoutThread = -2
+                    CheckPinWithoutThread = PIN_ESCAPE
                 End If
             Loop While (m_reset AndAlso Not m_pinRetryLeft.Equals(0) AndAlso Not res.Equals(DialogResult.Cancel))
 
@@ -157,11 +157,11 @@ Public Class CPin
                 If (m_actualPinLeft.Equals(0) AndAlso ((mnkCertificato Is Nothing AndAlso Not (main.myToken Is Nothing) AndAlso main.myToken.Init) OrElse (Not (mnkCertificato Is Nothing) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)))) Then
                     Security.Feitian.TokenEPass1K.Formatta()
                 End If
-                CheckPinWithoutThread = -100
+                CheckPinWithoutThread = PIN_WRONG
             End If
         Catch ex As Exception
             log.Error("#2# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
-            CheckPinWithoutThread = -1
+            CheckPinWithoutThread = PIN_NOTDEF
         End Try
     End Function
 
@@ -208,7 +208,7 @@ Public Class CPin
                                 m_actualPin = pin_inserito
                                 m_reset = False
                                 SetRetryLeft()
-                                CheckPin = 0
+                                CheckPin = PIN_OK
                             Else
                                 ' Il PIN è errato
                                 m_reset = True
@@ -235,10 +235,10 @@ Public Class CPin
                                         End If
                                     End If
                                 End If
-                                CheckPin = -2
+                                CheckPin = PIN_ESCAPE
                             End If
                         Else
-                            CheckPin = -2
+                            CheckPin = PIN_ESCAPE
                         End If
                         myThread = Nothing
                         newThreadCheckPin = Nothing
@@ -260,14 +260,14 @@ Public Class CPin
                         If (m_actualPinLeft.Equals(0) AndAlso ((mnkCertificato Is Nothing AndAlso Not (main.myToken Is Nothing) AndAlso main.myToken.Init) OrElse (Not (mnkCertificato Is Nothing) AndAlso mnkCertificato.VersioneBelleno.Equals(Belleno.Security.Certificato.VERSIONE_BELLENO.OFFICE)))) Then
                             Security.Feitian.TokenEPass1K.Formatta()
                         End If
-                        CheckPin = -100
+                        CheckPin = PIN_WRONG
                     End If
                 Catch ex As Exception
                     log.Error("#2# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
-                    CheckPin = -1
+                    CheckPin = PIN_NOTDEF
                 End Try
             Else
-                CheckPin = 0
+                CheckPin = PIN_OK
             End If
             'Reimposto la variabile per indicare che adesso posso fare il prossimo
             'controllo PIN:
@@ -276,7 +276,7 @@ Public Class CPin
             'Se onViusalAlert = False sono diventato inattivo mentre il form PIN è aperto
             'e nel frattempo era già stato riaperto un secondo form PIN, mentre il primo era
             'ancora in esecuzione.
-            CheckPin = -2
+            CheckPin = PIN_ESCAPE
         End If
     End Function
 
