@@ -132,7 +132,7 @@ Public Class CMobile
 
             ' The certificate is sent to the token only after its encrypted copy was written with
             ' result 0.
-            If Utility.EncByteInFile(certificato, path & nomeFile, pwd).Equals(0) Then
+            If Utility.EncByteInFile(certificato, path & nomeFile, pwd).Equals(Common.VB_NO_ERROR) Then
                 m = Certificates.InvioCertificatoDLL(certificato, PWD_STANDARD_CERTIFICATO.ToCharArray())
 
                 Select Case m

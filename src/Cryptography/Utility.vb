@@ -24,17 +24,17 @@ Public Class Utility
         Try
             Dim bytes As Byte() = Encoding.Unicode.GetBytes(str)
 
-            If Aes.Encrypt(bytes, cryptoKey).Equals(0) Then
+            If Aes.Encrypt(bytes, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 ' Convert now to Base64.
                 str = Convert.ToBase64String(bytes)
-                Return 0
+                Return Common.VB_NO_ERROR
             Else
-                EncryptString = -1
+                EncryptString = Common.VB_ERROR_RETURN
                 str = ""
             End If
         Catch ex As System.Exception
             log.Error("#1# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -52,16 +52,16 @@ Public Class Utility
         Try
             Dim bytes As Byte() = Convert.FromBase64String(str)
 
-            If Aes.Decrypt(bytes, cryptoKey).Equals(0) Then
+            If Aes.Decrypt(bytes, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 str = Encoding.Unicode.GetString(bytes)
-                Return 0
+                Return Common.VB_NO_ERROR
             Else
-                DecryptString = -1
+                DecryptString = Common.VB_ERROR_RETURN
                 str = ""
             End If
         Catch ex As System.Exception
             log.Error("#2# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -78,18 +78,18 @@ Public Class Utility
     Public Shared Function EncryptFile(ByVal pathFile As String, ByVal cryptoKey As String) As Integer
         Try
             Dim byteBuffer As Byte() = File.FileToByte(pathFile)
-            If Aes.Encrypt(byteBuffer, cryptoKey).Equals(0) Then
+            If Aes.Encrypt(byteBuffer, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 If File.ByteToFile(byteBuffer, pathFile).Equals(Common.VB_NO_ERROR) Then
                 Else
-                    Return -1
+                    Return Common.VB_ERROR_RETURN
                 End If
             Else
-                Return -1
+                Return Common.VB_ERROR_RETURN
             End If
 
         Catch ex As System.Exception
             log.Error("#3# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -108,13 +108,13 @@ Public Class Utility
     Public Shared Function EncryptFile(ByVal plainFile As String, ByVal cipherFile As String, ByVal cryptoKey As String) As Integer
         Try
             Dim byteBuffer As Byte() = File.FileToByte(plainFile)
-            If Aes.Encrypt(byteBuffer, cryptoKey).Equals(0) Then
+            If Aes.Encrypt(byteBuffer, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 If File.ByteToFile(byteBuffer, cipherFile).Equals(Common.VB_NO_ERROR) Then
                 Else
-                    Return -1
+                    Return Common.VB_ERROR_RETURN
                 End If
             Else
-                Return -1
+                Return Common.VB_ERROR_RETURN
             End If
 
         Catch ioEx As System.IO.IOException
@@ -122,7 +122,7 @@ Public Class Utility
             Return -2
         Catch ex As Exception
             log.Error("#5# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -139,18 +139,18 @@ Public Class Utility
     Public Shared Function DecryptFile(ByVal pathFile As String, ByVal cryptoKey As String) As Integer
         Try
             Dim byteBuffer As Byte() = File.FileToByte(pathFile)
-            If Aes.Decrypt(byteBuffer, cryptoKey).Equals(0) Then
+            If Aes.Decrypt(byteBuffer, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 If File.ByteToFile(byteBuffer, pathFile).Equals(Common.VB_NO_ERROR) Then
                 Else
-                    Return -1
+                    Return Common.VB_ERROR_RETURN
                 End If
             Else
-                Return -1
+                Return Common.VB_ERROR_RETURN
             End If
 
         Catch ex As System.Exception
             log.Error("#6# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -170,13 +170,13 @@ Public Class Utility
     Public Shared Function DecryptFile(ByVal plainFile As String, ByVal cipherFile As String, ByVal cryptoKey As String) As Integer
         Try
             Dim byteBuffer As Byte() = File.FileToByte(cipherFile)
-            If Aes.Decrypt(byteBuffer, cryptoKey).Equals(0) Then
+            If Aes.Decrypt(byteBuffer, cryptoKey).Equals(Common.VB_NO_ERROR) Then
                 If File.ByteToFile(byteBuffer, plainFile).Equals(Common.VB_NO_ERROR) Then
                 Else
-                    Return -1
+                    Return Common.VB_ERROR_RETURN
                 End If
             Else
-                Return -1
+                Return Common.VB_ERROR_RETURN
             End If
 
         Catch ioEx As System.IO.IOException
@@ -184,7 +184,7 @@ Public Class Utility
             Return -2
         Catch ex As Exception
             log.Error("#8# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -206,7 +206,7 @@ Public Class Utility
 
         Catch ex As System.Exception
             log.Error("#9# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
@@ -225,7 +225,7 @@ Public Class Utility
 
         Catch ex As System.Exception
             log.Error("#10# Catturata eccezione: " & ex.Message & (vbCr & vbLf & "Sorgente eccezione: " & ex.StackTrace))
-            Return -1
+            Return Common.VB_ERROR_RETURN
         End Try
     End Function
 
