@@ -356,7 +356,7 @@ Exit_Function:
 
                 ElseIf esitoRitorno = FT_ACCESS_DENIED Then
                     ' A rejected 12345678 still returns code 10 but writes no log entry.
-                    If pin.Equals("12345678") = False Then
+                    If pin.Equals(main.DEFAULT_PIN) = False Then
                         log.Error("#11# PIN Errato.")
                         '#11#
                     End If
