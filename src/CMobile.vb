@@ -357,9 +357,9 @@ Public Class CMobile
                     Next
 
                     Dim count As Integer = 0
-                    Dim esciperlaar As Boolean = False
+                    Dim datConvertito As Boolean = False
                     'Rende persistente la modifica dei dati relativi ai vecchi certificati *.cert
-                    While count < filesArray.Length AndAlso Not esciperlaar
+                    While count < filesArray.Length AndAlso Not datConvertito
                         If filesArray(count).Extension.ToLower.Equals(".dat") Then
 
                             Dim doc As New XmlDocument()
@@ -388,7 +388,7 @@ Public Class CMobile
                             doc = Nothing
 
                             File.Delete(filesArray(count).FullName)
-                            esciperlaar = True
+                            datConvertito = True
                         End If
                         count += 1
                     End While
