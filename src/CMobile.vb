@@ -767,8 +767,8 @@ Public Class CMobile
         Try
             ' The token record is "user,password,DOMAIN" with the domain upper-cased. A comma
             ' inside user or password would shift the fields.
-            Dim tempPwd As String = String.Join(",", New String() {user, pwd, domain.ToUpper})
-            If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), tempPwd.ToCharArray(), tempPwd.Length) = -1 Then
+            Dim recordUtente As String = String.Join(",", New String() {user, pwd, domain.ToUpper})
+            If BellenoUtility.WindowsLogin.WriteTokenInfo(main.myCPin.PIN.ToCharArray(), recordUtente.ToCharArray(), recordUtente.Length) = -1 Then
                 log.Error("AggiungiUtente - errore sGina")
                 Return False
             End If
