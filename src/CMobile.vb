@@ -586,14 +586,14 @@ Public Class CMobile
             p.Start()
             ' Wait for the process to exit.
             p.WaitForExit()
-            Dim temp As Integer = p.ExitCode
+            Dim exitCode As Integer = p.ExitCode
             ' Exit code 1 means the install succeeded, and it is mapped to 0. Any other exit code
             ' is returned unchanged.
-            If temp.Equals(1) Then
+            If exitCode.Equals(1) Then
                 errInst = 0
             Else
-                log.Error("Errore Installazione Gina: " & temp.ToString)
-                errInst = temp
+                log.Error("Errore Installazione Gina: " & exitCode.ToString)
+                errInst = exitCode
             End If
         Catch ex As Exception
             log.Error("#10# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
@@ -676,13 +676,13 @@ Public Class CMobile
             p.Start()
             ' Wait for the process to exit.
             p.WaitForExit()
-            Dim temp As Integer = p.ExitCode
+            Dim exitCode As Integer = p.ExitCode
             ' For uninstall, success is exit code 2, not 1.
-            If temp.Equals(2) Then
+            If exitCode.Equals(2) Then
                 errUninst = 0
             Else
-                log.Error("Errore Disinstallazione Gina: " & temp.ToString)
-                errUninst = temp
+                log.Error("Errore Disinstallazione Gina: " & exitCode.ToString)
+                errUninst = exitCode
             End If
         Catch ex As Exception
             log.Error("#11# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
