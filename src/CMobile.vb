@@ -27,7 +27,7 @@ Public Class CMobile
         Try
             Dim m_strCert As String = Application.StartupPath + "\certs"
             If Directory.Exists(m_strCert) Then
-                Dim m As Int32
+                Dim esitoImport As Int32
                 Dim byteCert() As Byte
                 ' Application.StartupPath(0) is the drive letter, so "E:\app" gives "E". Files
                 ' written on one drive will not decrypt with a key built on another drive.
@@ -48,7 +48,7 @@ Public Class CMobile
                             ' untouched cannot resend the previous file's bytes.
                             byteCert = Nothing
                             risp = Utility.DecFileInByte(byteCert, arrFile.FullName, m_Pwd)
-                            m = Certificates.InvioCertificatoDLL(byteCert, PWD_STANDARD_CERTIFICATO.ToCharArray())
+                            esitoImport = Certificates.InvioCertificatoDLL(byteCert, PWD_STANDARD_CERTIFICATO.ToCharArray())
                         Case ".ocert"
                             byteCert = Nothing
                             risp = Utility.DecFileInByte(byteCert, arrFile.FullName, m_Pwd)
@@ -74,16 +74,16 @@ Public Class CMobile
                             xEl = Nothing
                             xNodeList = Nothing
 
-                            m = Certificates.InvioCertificatoDLL(byteCert, m_PwdCert.ToCharArray())
+                            esitoImport = Certificates.InvioCertificatoDLL(byteCert, m_PwdCert.ToCharArray())
                         Case ".eutron"
                             Dim m_Byte() As Byte = Belleno.IO.File.FileToByte(arrFile.FullName)
                             Dim m_PwdCert As String = "eutron"
-                            m = Certificates.InvioCertificatoDLL(m_Byte, m_PwdCert.ToCharArray())
+                            esitoImport = Certificates.InvioCertificatoDLL(m_Byte, m_PwdCert.ToCharArray())
                     End Select
 
                     ' Only 1 means success. Any value not listed, including the initial 0,
                     ' produces no message.
-                    Select Case m
+                    Select Case esitoImport
                         Case -9
                             log.Error("Importa certificato - Eccezione non gestita.")
                             MsgBox("Importa certificato - Eccezione non gestita.")
@@ -124,7 +124,7 @@ Public Class CMobile
         Dim path As String = Application.StartupPath + "\certs\"
         Dim pwd As String = GetDriveSerialNumber(Application.StartupPath(0)).ToString() + main.myCPin.PIN
         Try
-            Dim m As Int32
+            Dim esitoImport As Int32
 
             If Not Directory.Exists(path) Then
                 Directory.CreateDirectory(path)
@@ -133,9 +133,9 @@ Public Class CMobile
             ' The certificate is sent to the token only after its encrypted copy was written with
             ' result 0.
             If Utility.EncByteInFile(certificato, path & nomeFile, pwd).Equals(Common.VB_NO_ERROR) Then
-                m = Certificates.InvioCertificatoDLL(certificato, PWD_STANDARD_CERTIFICATO.ToCharArray())
+                esitoImport = Certificates.InvioCertificatoDLL(certificato, PWD_STANDARD_CERTIFICATO.ToCharArray())
 
-                Select Case m
+                Select Case esitoImport
                     Case -9
                         log.Error("Importa certificato - Eccezione non gestita.")
                         MsgBox(main.msg_Mobile_NotManagedException)
