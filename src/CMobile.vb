@@ -36,22 +36,22 @@ Public Class CMobile
                 ' PIN "9999" give "123459999". A drive that is not ready gives serial -1.
                 Dim m_Pwd As String = dll_seriale.ToString() + main.myCPin.PIN
                 Dim d_Cert As New DirectoryInfo(m_strCert)
-                Dim arrFile As FileInfo
+                Dim fileCert As FileInfo
                 Dim risp As Integer
                 ' .mcert files are imported with the fixed standard password. .ocert files use the
                 ' password stored for them in certs.mdat. .eutron files are read unencrypted.
-                For Each arrFile In d_Cert.GetFiles()
-                    Select Case arrFile.Extension.ToLower
+                For Each fileCert In d_Cert.GetFiles()
+                    Select Case fileCert.Extension.ToLower
                         Case ".mcert"
-                            log.Info("Trovato file certificato: " & arrFile.Name)
+                            log.Info("Trovato file certificato: " & fileCert.Name)
                             ' Cleared for each file so that a decrypt that leaves the buffer
                             ' untouched cannot resend the previous file's bytes.
                             byteCert = Nothing
-                            risp = Utility.DecFileInByte(byteCert, arrFile.FullName, m_Pwd)
+                            risp = Utility.DecFileInByte(byteCert, fileCert.FullName, m_Pwd)
                             esitoImport = Certificates.InvioCertificatoDLL(byteCert, PWD_STANDARD_CERTIFICATO.ToCharArray())
                         Case ".ocert"
                             byteCert = Nothing
-                            risp = Utility.DecFileInByte(byteCert, arrFile.FullName, m_Pwd)
+                            risp = Utility.DecFileInByte(byteCert, fileCert.FullName, m_Pwd)
 
                             Dim certsDocument As New XmlDocument()
                             ' certs.mdat is decrypted again for every .ocert file.
@@ -64,7 +64,7 @@ Public Class CMobile
                             ' The first Cert element whose first attribute equals the file name
                             ' wins. With no match, the password stays empty.
                             While i < xNodeList.Count AndAlso Not bFound
-                                If xNodeList(i).Attributes(0).InnerText.Equals(arrFile.Name) Then
+                                If xNodeList(i).Attributes(0).InnerText.Equals(fileCert.Name) Then
                                     m_PwdCert = xNodeList(i).InnerText
                                     bFound = True
                                 End If
@@ -76,7 +76,7 @@ Public Class CMobile
 
                             esitoImport = Certificates.InvioCertificatoDLL(byteCert, m_PwdCert.ToCharArray())
                         Case ".eutron"
-                            Dim m_Byte() As Byte = Belleno.IO.File.FileToByte(arrFile.FullName)
+                            Dim m_Byte() As Byte = Belleno.IO.File.FileToByte(fileCert.FullName)
                             Dim m_PwdCert As String = "eutron"
                             esitoImport = Certificates.InvioCertificatoDLL(m_Byte, m_PwdCert.ToCharArray())
                     End Select
@@ -108,7 +108,7 @@ Public Class CMobile
                             log.Info("Certificato caricato con successo.")
                             'Certificate imported correctly
                     End Select
-                Next arrFile
+                Next fileCert
             End If
         Catch ex As Exception
             ' An exception here stops processing of all remaining files.
@@ -228,27 +228,27 @@ Public Class CMobile
         Try
             If Directory.Exists(path) Then
                 Dim d_Cert As New DirectoryInfo(path)
-                Dim arrFile As FileInfo
+                Dim fileCert As FileInfo
                 Dim certsExist As Boolean = False
                 Dim k As Integer
 
-                For Each arrFile In d_Cert.GetFiles()
-                    If arrFile.Extension.ToLower.Equals(".mcert") OrElse arrFile.Extension.ToLower.Equals(".ocert") Then
+                For Each fileCert In d_Cert.GetFiles()
+                    If fileCert.Extension.ToLower.Equals(".mcert") OrElse fileCert.Extension.ToLower.Equals(".ocert") Then
                         'prima di tutto decrypta il contenuto dei certificati con il vecchio pin
                         Dim byteCert() As Byte = Nothing
-                        k = Utility.DecFileInByte(byteCert, arrFile.FullName, dll_seriale.ToString() & oldPin)
+                        k = Utility.DecFileInByte(byteCert, fileCert.FullName, dll_seriale.ToString() & oldPin)
 
-                        File.Delete(arrFile.Name)
+                        File.Delete(fileCert.Name)
 
-                        k = Utility.EncByteInFile(byteCert, arrFile.FullName, dll_seriale.ToString() & newPin)
+                        k = Utility.EncByteInFile(byteCert, fileCert.FullName, dll_seriale.ToString() & newPin)
                         byteCert = Nothing
                         ' certs.mdat only matters to .ocert files, so it is re-keyed only if at
                         ' least one .ocert file was found.
-                        If Not certsExist AndAlso arrFile.Extension.ToLower().Equals(".ocert") Then
+                        If Not certsExist AndAlso fileCert.Extension.ToLower().Equals(".ocert") Then
                             certsExist = True
                         End If
                     End If
-                Next arrFile
+                Next fileCert
 
 
                 'All certificates reencrypted; done
