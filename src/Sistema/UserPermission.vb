@@ -35,12 +35,12 @@ Public Class UserPermission
         System.AppDomain.CurrentDomain.SetPrincipalPolicy(System.Security.Principal.PrincipalPolicy.NoPrincipal)
         System.AppDomain.CurrentDomain.SetPrincipalPolicy(System.Security.Principal.PrincipalPolicy.WindowsPrincipal)
         Dim principal As WindowsPrincipal = DirectCast(Threading.Thread.CurrentPrincipal, WindowsPrincipal)
-        Dim strTemp As String = principal.Identity.Name
+        Dim strNomeUtente As String = principal.Identity.Name
         ' Errors are skipped here; if reading this identity fails, the principal's name read above
         ' is returned instead.
         Dim Wi As WindowsIdentity = WindowsIdentity.GetCurrent()
-        strTemp = Wi.Name
-        Return strTemp
+        strNomeUtente = Wi.Name
+        Return strNomeUtente
 
     End Function
 
