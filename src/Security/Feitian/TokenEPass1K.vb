@@ -143,11 +143,11 @@ Namespace Security.Feitian
         Public Shared Function AvviaDriver(ByVal strDriver As String) As Boolean
             Dim esitoAvvioProcesso As Boolean = False
             Try
-                Dim studioStart As New System.Diagnostics.ProcessStartInfo
-                studioStart.FileName = strDriver
-                studioStart.CreateNoWindow = True
-                studioStart.Arguments = "-r -s"
-                Dim procTokenDriver As Process = System.Diagnostics.Process.Start(studioStart)
+                Dim startInfo As New System.Diagnostics.ProcessStartInfo
+                startInfo.FileName = strDriver
+                startInfo.CreateNoWindow = True
+                startInfo.Arguments = "-r -s"
+                Dim procTokenDriver As Process = System.Diagnostics.Process.Start(startInfo)
                 ' Process.Start can return Nothing when no new process is started, which is
                 ' reported as failure.
                 If procTokenDriver Is Nothing Then
