@@ -69,13 +69,13 @@ Partial Public Class frmCryptFile
 
     Private Sub btnChoiceFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChoiceFile.Click
         Dim odialog As OpenFileDialog
-        Dim dlgrilt As DialogResult
+        Dim dlgResult As DialogResult
 
         odialog = New OpenFileDialog
         odialog.Multiselect = False
         odialog.ShowHelp = False
-        dlgrilt = odialog.ShowDialog()
-        If dlgrilt = Windows.Forms.DialogResult.OK Then
+        dlgResult = odialog.ShowDialog()
+        If dlgResult = Windows.Forms.DialogResult.OK Then
             ' Setting the text raises TextChanged, which picks the mode and enables the crypt
             ' button.
             txtFile.Text = odialog.FileName
