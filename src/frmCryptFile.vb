@@ -85,14 +85,14 @@ Partial Public Class frmCryptFile
     Private Sub btnCrypt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCrypt.Click
         Dim FileDecrypt, FileCrypt, fileResultLocalName As String
         Dim intRes As Integer
-        Dim FileFlag As Boolean = False
+        Dim FileProcessed As Boolean = False
 
         Try
             intRes = main.myCPin.CheckPin(Me.Text)
             ' Any result other than 0 skips the whole operation.
             If intRes = 0 Then
                 'esempio completo di chiamata per decriptare e criptare un file
-                FileFlag = False
+                FileProcessed = False
                 FileDecrypt = txtFile.Text
                 If FileDecrypt = "" Then
                     'messaggio campo testo vuoto
@@ -107,19 +107,19 @@ Partial Public Class frmCryptFile
                         ' "a.txt" becomes "a.txt.mnk" beside the source.
                         FileCrypt = FileDecrypt + ".mnk"
                         Select Case Cryptography.Utility.EncryptFile(FileDecrypt, FileCrypt, mnkCertificato.EncryptedKey(myCPin.PIN))
-                            ' Any code other than 0, -1 or -2 shows no message and leaves FileFlag
+                            ' Any code other than 0, -1 or -2 shows no message and leaves FileProcessed
                             ' False.
                             Case 0
                                 MsgBox(frm_CryptFile_CryptOk)
-                                FileFlag = True
+                                FileProcessed = True
                                 'ok
                             Case -1
                                 MsgBox(frm_CryptFile_Problem)
-                                FileFlag = False
+                                FileProcessed = False
                                 'file vuoto
                             Case -2
                                 MsgBox(frm_CryptFile_FileInUse)
-                                FileFlag = False
+                                FileProcessed = False
                                 'file utilizzato
                         End Select
                     ElseIf btnCrypt.Text = frm_CryptFile_Decrittografa Then
@@ -137,15 +137,15 @@ Partial Public Class frmCryptFile
                             Select Case Cryptography.Utility.DecryptFile(fileResultLocalName, FileDecrypt, mnkCertificato.EncryptedKey(myCPin.PIN))
                                 Case 0
                                     MsgBox(frm_CryptFile_DecryptOk)
-                                    FileFlag = True
+                                    FileProcessed = True
                                     'ok
                                 Case -1
                                     MsgBox(frm_CryptFile_Problem)
-                                    FileFlag = False
+                                    FileProcessed = False
                                     'file vuoto
                                 Case -2
                                     MsgBox(frm_CryptFile_FileInUse)
-                                    FileFlag = False
+                                    FileProcessed = False
                                     'file utilizzato
                             End Select
                         Else
@@ -154,7 +154,7 @@ Partial Public Class frmCryptFile
                     End If
                     ' In decrypt mode FileDecrypt is the .mnk file, so the encrypted file is the
                     ' one deleted. Deletion happens only after a 0 result.
-                    If cbDeleteFile.CheckState = CheckState.Checked AndAlso FileFlag = True Then
+                    If cbDeleteFile.CheckState = CheckState.Checked AndAlso FileProcessed = True Then
                         System.IO.File.Delete(FileDecrypt)
                     End If
                     ' The placeholder is not an existing file, so TextChanged disables the crypt
