@@ -83,7 +83,7 @@ Partial Public Class frmCryptFile
     End Sub
 
     Private Sub btnCrypt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCrypt.Click
-        Dim FileDecrypt, FileCrypt, fileResultLocalName As String
+        Dim FileSource, FileCrypt, fileResultLocalName As String
         Dim intRes As Integer
         Dim FileProcessed As Boolean = False
 
@@ -93,11 +93,11 @@ Partial Public Class frmCryptFile
             If intRes = 0 Then
                 'esempio completo di chiamata per decriptare e criptare un file
                 FileProcessed = False
-                FileDecrypt = txtFile.Text
-                If FileDecrypt = "" Then
+                FileSource = txtFile.Text
+                If FileSource = "" Then
                     'messaggio campo testo vuoto
                     log.Debug("il campo deve essere pieno")
-                ElseIf Not System.IO.File.Exists(FileDecrypt) Then
+                ElseIf Not System.IO.File.Exists(FileSource) Then
                     log.Debug("Il file non esiste")
                 Else
                     Me.Visible = False
@@ -105,8 +105,8 @@ Partial Public Class frmCryptFile
                     ' different.
                     If btnCrypt.Text = frm_CryptFile_Crittografa Then
                         ' "a.txt" becomes "a.txt.mnk" beside the source.
-                        FileCrypt = FileDecrypt + ".mnk"
-                        Select Case Cryptography.Utility.EncryptFile(FileDecrypt, FileCrypt, mnkCertificato.EncryptedKey(myCPin.PIN))
+                        FileCrypt = FileSource + ".mnk"
+                        Select Case Cryptography.Utility.EncryptFile(FileSource, FileCrypt, mnkCertificato.EncryptedKey(myCPin.PIN))
                             ' Any code other than 0, -1 or -2 shows no message and leaves FileProcessed
                             ' False.
                             Case 0
@@ -125,7 +125,7 @@ Partial Public Class frmCryptFile
                     ElseIf btnCrypt.Text = frm_CryptFile_Decrittografa Then
                         ' The ".mnk" suffix is stripped for the suggested name, e.g. "a.txt.mnk"
                         ' gives "a.txt".
-                        fileResultLocalName = FileDecrypt.Substring(0, FileDecrypt.Length - 4)
+                        fileResultLocalName = FileSource.Substring(0, FileSource.Length - 4)
                         Dim dialog As New SaveFileDialog
                         dialog.FileName = fileResultLocalName
                         dialog.CheckFileExists = False
@@ -134,7 +134,7 @@ Partial Public Class frmCryptFile
                         If fileResultLocalName <> "" And res = Windows.Forms.DialogResult.OK Then
                             ' The destination comes first here, while EncryptFile takes the source
                             ' first.
-                            Select Case Cryptography.Utility.DecryptFile(fileResultLocalName, FileDecrypt, mnkCertificato.EncryptedKey(myCPin.PIN))
+                            Select Case Cryptography.Utility.DecryptFile(fileResultLocalName, FileSource, mnkCertificato.EncryptedKey(myCPin.PIN))
                                 Case 0
                                     MsgBox(frm_CryptFile_DecryptOk)
                                     FileProcessed = True
@@ -152,10 +152,10 @@ Partial Public Class frmCryptFile
                             log.Error("Il file selezionato è vuoto")
                         End If
                     End If
-                    ' In decrypt mode FileDecrypt is the .mnk file, so the encrypted file is the
+                    ' In decrypt mode FileSource is the .mnk file, so the encrypted file is the
                     ' one deleted. Deletion happens only after a 0 result.
                     If cbDeleteFile.CheckState = CheckState.Checked AndAlso FileProcessed = True Then
-                        System.IO.File.Delete(FileDecrypt)
+                        System.IO.File.Delete(FileSource)
                     End If
                     ' The placeholder is not an existing file, so TextChanged disables the crypt
                     ' button and hides the checkbox.
