@@ -247,7 +247,7 @@ Public Class CPin
                         'appartenenza (Outlook per l'appunto)
                         Dim outlookHwnd As IntPtr = CType(nOutlookHwnd, IntPtr)
 
-                        Dim nRet As Integer = CInt(Utility.ForceForegroundWindow(outlookHwnd))
+                        Utility.ForceForegroundWindow(outlookHwnd)
 
 
                     Loop While (m_reset AndAlso Not m_pinRetryLeft.Equals(0) AndAlso Not res.Equals(DialogResult.Cancel))
