@@ -758,7 +758,7 @@ Public Shared Function ObjectFromLresult( _
             ' non-empty mappa, plus WantTB and a URL not on urlHideList (controllerAllow). An
             ' already visible toolbar is left as is and False is returned, as on every path
             ' without an explicit Return.
-            If hasForm AndAlso (Not CStr(nomeFileMacro) = "") AndAlso (mappa.Count > 0) Then
+            If hasForm AndAlso (Not nomeFileMacro = "") AndAlso (mappa.Count > 0) Then
 
 
                 ShellWindowsListener.ToolBarController.macrofilename = nomeFileMacro

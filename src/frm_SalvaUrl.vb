@@ -134,7 +134,7 @@ Public Class frm_SalvaUrl
                     If tbm.FormsCount(i).formname = dataToSave.TableName Then
                         txt_URL.Text = tbm.FormsCount(i).formdescription
                         txt_URL.Enabled = False
-                        autofillValue = CInt(tbm.FormsCount(i).FormAutoFillValue)
+                        autofillValue = tbm.FormsCount(i).FormAutoFillValue
                         Select Case tbm.FormsCount(i).FormAutoFillValue
                             Case 0, 2
                                 chk_AutoSubmit.CheckState = CheckState.Unchecked
