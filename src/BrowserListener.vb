@@ -545,7 +545,6 @@ Public Shared Function ObjectFromLresult( _
 
                 'recupero l'oggetto webbrowser associato al singolo Form
                 Dim webbro As Object = Nothing
-                Dim ifWebBrow As IntPtr = IntPtr.Zero
 
                 ' The browser object is used as it is: the round trip through its IDispatch pointer
                 ' (GetIDispatchForObject + GetTypedObjectForIUnknown) gives the same object on Windows and
@@ -799,7 +798,6 @@ Public Shared Function ObjectFromLresult( _
     Private Function EsisteInMappa(ByVal url As String) As Boolean
         For i As Integer = 0 To mappa.Count - 1
             Dim webbro As Object = Nothing
-            Dim ifWebBrow As IntPtr = IntPtr.Zero
 
             ' The browser object is used as it is: the round trip through its IDispatch pointer
             ' (GetIDispatchForObject + GetTypedObjectForIUnknown) gives the same object on Windows and

@@ -249,9 +249,7 @@ Partial Public Class frmController
 
         For j As Integer = 0 To Me.MappaPtr.Count - 1
             Try
-                Dim win As New IntPtr
                 Dim obj
-                win = IntPtr.Zero
                 ' Used as it is: the round trip through IDispatch overflows the stack under Mono.
                 obj = Me.MappaPtr(j)
                 doc = CType(obj, IWebBrowser2).Document
@@ -304,9 +302,7 @@ Partial Public Class frmController
         Dim e_npw As Boolean = False
         For i As Integer = 0 To Me.MappaPtr.Count - 1
             Try
-                Dim win As New IntPtr
                 Dim obj
-                win = IntPtr.Zero
                 ' Used as it is: the round trip through IDispatch overflows the stack under Mono.
                 obj = Me.MappaPtr(i)
                 Dim doc As HTMLDocument
