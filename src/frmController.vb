@@ -36,10 +36,10 @@ Partial Public Class frmController
         Dim y As Integer
     End Structure
     Private Structure RECT
-        Dim Left_Renamed As Integer
-        Dim Top_Renamed As Integer
-        Dim Right_Renamed As Integer
-        Dim Bottom_Renamed As Integer
+        Dim Left As Integer
+        Dim Top As Integer
+        Dim Right As Integer
+        Dim Bottom As Integer
     End Structure
     Private Const PS_SOLID As Short = 0
     Private bCaptured As Boolean
@@ -109,7 +109,7 @@ Partial Public Class frmController
                 Call GetWindowRect(iehWnd.ToInt32(), rct)
 
 
-                Dim ieRect As Rectangle = System.Drawing.Rectangle.FromLTRB(rct.Left_Renamed, rct.Top_Renamed, rct.Right_Renamed, rct.Bottom_Renamed)
+                Dim ieRect As Rectangle = System.Drawing.Rectangle.FromLTRB(rct.Left, rct.Top, rct.Right, rct.Bottom)
 
 
                 ' The panel goes 80 pixels left of the IE window's right edge, just below its
@@ -543,7 +543,7 @@ Partial Public Class frmController
                 ' moved. Example: window at (500,100), press at (520,110) and cursor now at
                 ' (600,150) gives (580,140). SWP_NOSIZE and SWP_NOZORDER make the size and z-order
                 ' arguments ignored.
-                Call SetWindowPos(Handle.ToInt32(), 0, rcStartPos.Left_Renamed + ptCursor.x - ptStartCursor.x, rcStartPos.Top_Renamed + ptCursor.y - ptStartCursor.y, 0, 0, SWP_NOZORDER Or SWP_NOSIZE)
+                Call SetWindowPos(Handle.ToInt32(), 0, rcStartPos.Left + ptCursor.x - ptStartCursor.x, rcStartPos.Top + ptCursor.y - ptStartCursor.y, 0, 0, SWP_NOZORDER Or SWP_NOSIZE)
                 h = False
             End If
         Catch ex As Exception
