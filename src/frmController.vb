@@ -525,7 +525,7 @@ Partial Public Class frmController
 
     End Sub
 
-    Private h As Boolean
+    Private settingPosition As Boolean
     Private Sub frmCircForm_MouseMove(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         Dim Button As Short
         Dim shift As Short
@@ -533,10 +533,10 @@ Partial Public Class frmController
         Try
             Button = eventArgs.Button \ &H100000
             shift = System.Windows.Forms.Control.ModifierKeys \ &H10000
-            ' h is True only while SetWindowPos runs, so a MouseMove raised during the move does
+            ' settingPosition is True only while SetWindowPos runs, so a MouseMove raised during the move does
             ' not start a nested move.
-            If bCaptured And Button = System.Windows.Forms.MouseButtons.Left \ &H100000 And Not h Then
-                h = True
+            If bCaptured And Button = System.Windows.Forms.MouseButtons.Left \ &H100000 And Not settingPosition Then
+                settingPosition = True
                 isMoving = True
                 GetCursorPos(ptCursor)
                 ' Screen coordinates are used because eventArgs are relative to the window being
@@ -544,7 +544,7 @@ Partial Public Class frmController
                 ' (600,150) gives (580,140). SWP_NOSIZE and SWP_NOZORDER make the size and z-order
                 ' arguments ignored.
                 Call SetWindowPos(Handle.ToInt32(), 0, rcStartPos.Left + ptCursor.x - ptStartCursor.x, rcStartPos.Top + ptCursor.y - ptStartCursor.y, 0, 0, SWP_NOZORDER Or SWP_NOSIZE)
-                h = False
+                settingPosition = False
             End If
         Catch ex As Exception
             log.Error("#frmCircForm_MouseMove#: " + ex.Message)
