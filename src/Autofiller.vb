@@ -17,8 +17,8 @@ Public Class AutoFiller
 		Get
 			' This is the same condition Fill checks: exactly one form with exactly one
 			' version.
-			If MFile.FormsCount.Length = 1 Then
-				If MFile.FormsCount(0).VersionCount = 1 Then
+			If MFile.Forms.Length = 1 Then
+				If MFile.Forms(0).VersionCount = 1 Then
 					Return True
 				Else
 					Return False
@@ -52,9 +52,9 @@ Public Class AutoFiller
 
 		AutoSubmitAllowed = AllowAutoSubmit
 
-		If MFile.FormsCount.Length = 1 Then
-			If MFile.FormsCount(0).VersionCount = 1 Then
-				Return FillFormSelected(MFile.FormsCount(0).formdescription, GetVersionDesc(), formHandle, force)
+		If MFile.Forms.Length = 1 Then
+			If MFile.Forms(0).VersionCount = 1 Then
+				Return FillFormSelected(MFile.Forms(0).formdescription, GetVersionDesc(), formHandle, force)
 
 			End If
 

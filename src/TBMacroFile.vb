@@ -32,7 +32,7 @@ Public Class TBMacroFile
     Private ReadOnly log As log4net.ILog = log4net.LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
 
     ''' <summary>
-    ''' Un form del file, come lo leggono i chiamanti di FormsCount.
+    ''' Un form del file, come lo leggono i chiamanti di Forms.
     ''' </summary>
     Public Class FormItem
         ' Nome del form nella pagina (TableName della DataTable salvata)
@@ -78,7 +78,7 @@ Public Class TBMacroFile
     ''' I form del documento caricato da Load (lo carica se non è stato fatto). Mai Nothing: un
     ''' file che manca o non si decifra dà un array vuoto.
     ''' </summary>
-    Public Function FormsCount() As FormItem()
+    Public Function Forms() As FormItem()
         If m_forms Is Nothing Then Me.Load()
         Return m_forms
     End Function

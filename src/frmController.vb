@@ -232,12 +232,12 @@ Partial Public Class frmController
 
         formName = ""
 
-        For i As Integer = 0 To tbm.FormsCount.Length - 1
+        For i As Integer = 0 To tbm.Forms.Length - 1
 
             ' There is no Exit For, so with duplicate descriptions the last matching form wins.
             ' With no match, formName stays "".
-            If formDescr = tbm.FormsCount(i).formdescription Then
-                formName = tbm.FormsCount(i).formname
+            If formDescr = tbm.Forms(i).formdescription Then
+                formName = tbm.Forms(i).formname
             End If
         Next
 
@@ -388,8 +388,8 @@ Partial Public Class frmController
             e.Cancel = True
             Dim tbm As New TBMacroFile(macrofilename, "", "", "", 0)
             tbm.Load()
-            If tbm.FormsCount.Length = 1 Then
-                If tbm.FormsCount(0).VersionCount <= 1 Then
+            If tbm.Forms.Length = 1 Then
+                If tbm.Forms(0).VersionCount <= 1 Then
                     Dim url As String = macrofilename
                     url = url.Replace(main.macroFilePath, "")
                     ' Removes the folder prefix and the last 9 characters. A remainder shorter

@@ -129,13 +129,13 @@ Public Class frm_SalvaUrl
             reader = tbm.Load()
 
             ' seek the URL, populate the url name 
-            If tbm.FormsCount.Length > 0 Then
-                For i As Integer = 0 To tbm.FormsCount.Length - 1
-                    If tbm.FormsCount(i).formname = dataToSave.TableName Then
-                        txt_URL.Text = tbm.FormsCount(i).formdescription
+            If tbm.Forms.Length > 0 Then
+                For i As Integer = 0 To tbm.Forms.Length - 1
+                    If tbm.Forms(i).formname = dataToSave.TableName Then
+                        txt_URL.Text = tbm.Forms(i).formdescription
                         txt_URL.Enabled = False
-                        autofillValue = tbm.FormsCount(i).FormAutoFillValue
-                        Select Case tbm.FormsCount(i).FormAutoFillValue
+                        autofillValue = tbm.Forms(i).FormAutoFillValue
+                        Select Case tbm.Forms(i).FormAutoFillValue
                             Case 0, 2
                                 chk_AutoSubmit.CheckState = CheckState.Unchecked
                                 chk_AutoSubmit.Enabled = False

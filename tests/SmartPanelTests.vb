@@ -132,7 +132,7 @@ Public Class SmartPanelTests
                 Dim tbm As New TBMacroFile(listener.macroDIR & "www.example.test.xml.mmnk", "", "", "", 0)
                 Dim xml As XmlDocument = tbm.Load()
                 Assert.NotNull(xml)
-                Assert.Equal("login", tbm.FormsCount(0).formname)
+                Assert.Equal("login", tbm.Forms(0).formname)
                 Assert.Equal("segreto", xml.SelectSingleNode("/site/form[@descr='Example']/ver[@descr='personale']/input[@name='pass']").InnerText)
                 Assert.Equal(URL, xml.DocumentElement.GetAttribute("url"))
                 Assert.True(main.macros.IsPresent("Example · personale"))

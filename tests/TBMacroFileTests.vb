@@ -43,11 +43,11 @@ Public Class TBMacroFileTests
 
         Dim letto As New TBMacroFile(file, "", "", "", 0)
         Dim doc As XmlDocument = letto.Load()
-        Assert.Equal(1, letto.FormsCount.Length)
-        Assert.Equal("login", letto.FormsCount(0).formname)
-        Assert.Equal("Example", letto.FormsCount(0).formdescription)
-        Assert.Equal(1, letto.FormsCount(0).FormAutoFillValue)
-        Assert.Equal(1, letto.FormsCount(0).VersionCount)
+        Assert.Equal(1, letto.Forms.Length)
+        Assert.Equal("login", letto.Forms(0).formname)
+        Assert.Equal("Example", letto.Forms(0).formdescription)
+        Assert.Equal(1, letto.Forms(0).FormAutoFillValue)
+        Assert.Equal(1, letto.Forms(0).VersionCount)
         Assert.Equal("segreto", doc.SelectSingleNode("/site/form[@descr='Example']/ver[@descr='personale']/input[@name='pass' and @type='password']").InnerText)
         Assert.True(letto.checkVersionRegistered(New String() {"user=mario", "pass=segreto"}, "login"))
         Assert.False(letto.checkVersionRegistered(New String() {"user=mario", "pass=nuova"}, "login"))
@@ -58,8 +58,8 @@ Public Class TBMacroFileTests
 
         letto = New TBMacroFile(file, "", "", "", 0)
         letto.Load()
-        Assert.Equal(1, letto.FormsCount.Length)
-        Assert.Equal(2, letto.FormsCount(0).VersionCount)
+        Assert.Equal(1, letto.Forms.Length)
+        Assert.Equal(2, letto.Forms(0).VersionCount)
         Assert.True(letto.checkVersionRegistered(New String() {"user=mario", "pass=nuova"}, "login"))
     End Sub
 
