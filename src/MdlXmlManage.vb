@@ -31,7 +31,7 @@ Module MdlXmlManage
         Dim newTn As TreeNode
         Dim TagName As String
 
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
 
         TagName = ""
         Dim CurrNodeList As XmlNodeList
@@ -43,14 +43,14 @@ Module MdlXmlManage
             ' Nothing. The lookups below then fail inside the Try and the file is not rewritten.
             RetCode = Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
             If RetCode.Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
             'Ottengo il Tag relativo al nodo cliccato.
             Dim RootNode As XmlNode
-            RootNode = GENERIC_INFO_XML.DocumentElement
+            RootNode = XmlDoc.DocumentElement
             GetTagName(Node.Text, RootNode, "descr", TagName)
             'Controllo il figlio cliccato se è editable posso aggiungere un figlio.
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
             ' GetElementsByTagName returns every element with that name in document order and only
             ' the first is used. "My Folder" and "My-Folder" both become element My-Folder, so
             ' either lookup reaches whichever comes first.
@@ -61,29 +61,29 @@ Module MdlXmlManage
                 'aggiungo il nodo figlio al nodo elemento in questione
                 Dim ChildNodeElement, ChildNodeAttr As XmlNode
                 'Creo l'elemento
-                ChildNodeElement = GENERIC_INFO_XML.CreateNode(XmlNodeType.Element, FolderName.Replace(" ", "-"), "")
+                ChildNodeElement = XmlDoc.CreateNode(XmlNodeType.Element, FolderName.Replace(" ", "-"), "")
                 'Creo gli attributi del elemento
-                ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "descr", "")
+                ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "descr", "")
                 ChildNodeAttr.Value = FolderName
                 ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "img", "")
+                ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "img", "")
                 ChildNodeAttr.Value = "default"
                 ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "editable", "")
+                ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "editable", "")
                 ChildNodeAttr.Value = "True"
                 ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "type", "")
+                ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "type", "")
                 ChildNodeAttr.Value = "cartella"
                 ChildNodeElement.Attributes.Append(ChildNodeAttr)
                 'appendo l'elemento creato al child node current
                 CurrNode.AppendChild(ChildNodeElement)
                 'Salvo il treeview aggiornato.
-                RetCode = Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
+                RetCode = Utility.EncStringInFile(XmlDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
                 If RetCode.Equals(0) Then
                     'aggiungo il nodo al treeview solo se salvato
                     newTn = Node.Nodes.Add(FolderName)
                 End If
-                GENERIC_INFO_XML = Nothing
+                XmlDoc = Nothing
             End If
         Catch ex As Exception
             log.Error("#1# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
@@ -94,22 +94,22 @@ Module MdlXmlManage
     Public Function DelFolder(ByVal Node As TreeNode, ByVal FolderName As String) As Integer
         Dim TagName As String
         Dim CryptedString As String
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         TagName = ""
         CryptedString = ""
 
         Try
             Dim RetCode As Integer = Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
             If RetCode.Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
             'Ottengo il Tag relativo al nodo cliccato.
             Dim RootNode As XmlNode
-            RootNode = GENERIC_INFO_XML.DocumentElement
+            RootNode = XmlDoc.DocumentElement
             GetTagName(Node.Text, RootNode, "descr", TagName)
 
             Dim CurrNodeList As XmlNodeList
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
             Dim CurrNode As XmlNode
             CurrNode = CurrNodeList.Item(0)
             Dim RowDeleted As Integer
@@ -118,13 +118,13 @@ Module MdlXmlManage
             ' the file is not rewritten.
             If RowDeleted > 0 Then
                 'Salvo il treeview aggiornato.
-                RetCode = Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
+                RetCode = Utility.EncStringInFile(XmlDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
                 If RetCode.Equals(0) Then
 
 
                 End If
             End If
-            GENERIC_INFO_XML = Nothing
+            XmlDoc = Nothing
         Catch ex As Exception
             log.Error("#2# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
         End Try
@@ -259,27 +259,27 @@ Module MdlXmlManage
     ''' TreeNode text is not changed here, and callers always get 0.
     ''' </summary>
     Public Function ModFolderName(ByVal Node As TreeNode, ByVal NewFolderName As String) As Integer
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         Dim TagName As String
         TagName = ""
         Dim CryptedString As String = ""
         Try
             If Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
             'Ottengo il Tag relativo al testo del tn selezionato.
             Dim RootNode As XmlNode
-            RootNode = GENERIC_INFO_XML.DocumentElement
+            RootNode = XmlDoc.DocumentElement
             GetTagName(Node.Text, RootNode, "descr", TagName)
             Dim CurrNodeList As XmlNodeList
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
             Dim CurrNode As XmlNode
             CurrNode = CurrNodeList.Item(0)
             CurrNode.Attributes("descr").Value = NewFolderName
-            If Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
+            If Utility.EncStringInFile(XmlDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
 
             End If
-            GENERIC_INFO_XML = Nothing
+            XmlDoc = Nothing
         Catch ex As Exception
             log.Error("#7# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
         End Try
@@ -291,7 +291,7 @@ Module MdlXmlManage
     ''' an Integer or String. An unknown key, or one missing from the file, returns Nothing.
     ''' </summary>
     Public Function GetTreeConfig(ByVal XmlNodeToSearch As String) As Object
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         Dim TagName As String
         TagName = ""
         Dim CryptedString As String = ""
@@ -299,15 +299,15 @@ Module MdlXmlManage
         Try
             Dim RetCode As Integer = Utility.DecFileInString(CryptedString, GENERIC_INFO_XML_CONFIG, "<ENCRYPTION_PASSWORD>")
             If RetCode.Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
             'Ottengo il Tag relativo al nodo cliccato.
             Dim RootNode As XmlNode
-            RootNode = GENERIC_INFO_XML.DocumentElement
+            RootNode = XmlDoc.DocumentElement
             GetTagName(XmlNodeToSearch, RootNode, "descr", TagName)
 
             Dim CurrNodeList As XmlNodeList
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
             Dim CurrNode As XmlNode
             CurrNode = CurrNodeList.Item(0)
 
@@ -368,27 +368,27 @@ Module MdlXmlManage
     ''' the Try and the file is not written.
     ''' </summary>
     Public Sub SetTreeConfig(ByVal XmlNodeToSearch As String, ByVal NewValue As Object)
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         Dim TagName As String
         TagName = ""
         Dim CryptedString As String = ""
 
         Try
             If Utility.DecFileInString(CryptedString, GENERIC_INFO_XML_CONFIG, "<ENCRYPTION_PASSWORD>").Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
             'Ottengo il Tag relativo al nodo cliccato.
             Dim RootNode As XmlNode
-            RootNode = GENERIC_INFO_XML.DocumentElement
+            RootNode = XmlDoc.DocumentElement
             GetTagName(XmlNodeToSearch, RootNode, "descr", TagName)
 
             Dim CurrNodeList As XmlNodeList
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
             Dim CurrNode As XmlNode
             CurrNode = CurrNodeList.Item(0)
 
             CurrNode.InnerText = NewValue
-            If Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, GENERIC_INFO_XML_CONFIG, "<ENCRYPTION_PASSWORD>").Equals(0) Then
+            If Utility.EncStringInFile(XmlDoc.InnerXml, GENERIC_INFO_XML_CONFIG, "<ENCRYPTION_PASSWORD>").Equals(0) Then
 
             End If
         Catch ex As Exception
@@ -431,22 +431,22 @@ Module MdlXmlManage
     ''' added, and the file is rewritten either way.
     ''' </summary>
     Public Sub SetPropertyIsExpanded(ByVal XmlNodeToSearch As String, ByVal BExpanded As String)
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         Dim CryptedString As String = ""
         Dim RetCode As Integer
         RetCode = Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
         If RetCode.Equals(0) Then
-            GENERIC_INFO_XML.InnerXml = CryptedString
+            XmlDoc.InnerXml = CryptedString
         End If
         'Ottengo il Tag relativo al nodo cliccato.
         Dim RootNode As XmlNode
-        RootNode = GENERIC_INFO_XML.DocumentElement
+        RootNode = XmlDoc.DocumentElement
         Dim TextToSearch As String
         TextToSearch = ""
         GetTagName(XmlNodeToSearch, RootNode, "lng", TextToSearch)
 
         Dim CurrNodeList As XmlNodeList
-        CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TextToSearch)
+        CurrNodeList = XmlDoc.GetElementsByTagName(TextToSearch)
         Dim CurrNode As XmlNode
         CurrNode = CurrNodeList.Item(0)
 
@@ -455,7 +455,7 @@ Module MdlXmlManage
         If Not Attr Is Nothing Then
             CurrNode.Attributes("isexpanded").Value = BExpanded
         End If
-        RetCode = Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
+        RetCode = Utility.EncStringInFile(XmlDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
         If RetCode.Equals(0) Then
 
         End If
@@ -549,13 +549,13 @@ Module MdlXmlManage
         'Ottengo il Tag relativo al nodo cliccato.
         Dim CurrNodeList As XmlNodeList
 
-        Dim GENERIC_INFO_XML As New XmlDocument
+        Dim XmlDoc As New XmlDocument
         Dim CryptedString As String = ""
         If Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
-            GENERIC_INFO_XML.InnerXml = CryptedString
+            XmlDoc.InnerXml = CryptedString
         End If
 
-        CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+        CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
 
         Dim CurrNode As XmlNode = CurrNodeList.Item(0)
         Try
@@ -575,15 +575,15 @@ Module MdlXmlManage
             'Ottengo il Tag relativo al nodo cliccato.
             Dim CurrNodeList As XmlNodeList
 
-            Dim GENERIC_INFO_XML As New XmlDocument
+            Dim XmlDoc As New XmlDocument
             Dim CryptedString As String = ""
             Dim RetCode As Integer
             RetCode = Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>")
             If RetCode.Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
 
-            CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+            CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
 
             For iCount As Integer = 0 To CurrNodeList.Count - 1
                 Dim CurrNode As XmlNode = CurrNodeList.Item(iCount)
@@ -645,13 +645,13 @@ Module MdlXmlManage
         GetItemAttribute = ""
 
         Try
-            Dim GENERIC_INFO_XML As New XmlDocument
+            Dim XmlDoc As New XmlDocument
             Dim CryptedString As String = ""
             If Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
-                GENERIC_INFO_XML.InnerXml = CryptedString
+                XmlDoc.InnerXml = CryptedString
             End If
 
-            LoopForXmlChildForGetAttribute(GENERIC_INFO_XML.DocumentElement, NodeText, Attr)
+            LoopForXmlChildForGetAttribute(XmlDoc.DocumentElement, NodeText, Attr)
             GetItemAttribute = NodeText
         Catch ex As Exception
             log.Error("#16# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
@@ -706,21 +706,21 @@ Module MdlXmlManage
     Public Function LoadMacro(ByVal NodeName As String) As XmlDocument
         LoadMacro = Nothing
         Try
-            Dim GENERIC_INFO_XML As New XmlDocument
+            Dim XmlDoc As New XmlDocument
             Dim TagName As String
             TagName = ""
             Dim CryptedString As String = ""
             Try
                 If Utility.DecFileInString(CryptedString, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
-                    GENERIC_INFO_XML.InnerXml = CryptedString
+                    XmlDoc.InnerXml = CryptedString
                 End If
                 'Ottengo il Tag relativo al nodo cliccato.
                 Dim RootNode As XmlNode
-                RootNode = GENERIC_INFO_XML.DocumentElement
+                RootNode = XmlDoc.DocumentElement
                 GetTagName(NodeName, RootNode, "descr", TagName)
 
                 Dim CurrNodeList As XmlNodeList
-                CurrNodeList = GENERIC_INFO_XML.GetElementsByTagName(TagName)
+                CurrNodeList = XmlDoc.GetElementsByTagName(TagName)
                 Dim CurrNode As XmlNode
                 CurrNode = CurrNodeList.Item(0)
                 'Svuoto eventuali contenuti per ricrearli
@@ -734,29 +734,29 @@ Module MdlXmlManage
                     'aggiungo il nodo figlio al nodo elemento in questione
                     Dim ChildNodeElement, ChildNodeAttr As XmlNode
                     'Creo l'elemento
-                    ChildNodeElement = GENERIC_INFO_XML.CreateNode(XmlNodeType.Element, MacroName, "")
+                    ChildNodeElement = XmlDoc.CreateNode(XmlNodeType.Element, MacroName, "")
                     'Creo gli attributi del elemento
-                    ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "descr", "")
+                    ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "descr", "")
                     ChildNodeAttr.Value = main.macros.ListaMacro(iCount).MacroName
                     ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                    ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "img", "")
+                    ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "img", "")
                     ChildNodeAttr.Value = "macro"
                     ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                    ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "editable", "")
+                    ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "editable", "")
                     ChildNodeAttr.Value = "True"
                     ChildNodeElement.Attributes.Append(ChildNodeAttr)
-                    ChildNodeAttr = GENERIC_INFO_XML.CreateNode(XmlNodeType.Attribute, "type", "")
+                    ChildNodeAttr = XmlDoc.CreateNode(XmlNodeType.Attribute, "type", "")
                     ChildNodeAttr.Value = "macro"
                     ChildNodeElement.Attributes.Append(ChildNodeAttr)
                     'appendo l'elemento creato al child node current
                     CurrNode.AppendChild(ChildNodeElement)
                 Next
                 'Salvo il treeview aggiornato.
-                If Utility.EncStringInFile(GENERIC_INFO_XML.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
+                If Utility.EncStringInFile(XmlDoc.InnerXml, main.GENERIC_INFO_XML, "<ENCRYPTION_PASSWORD>").Equals(0) Then
 
                 End If
-                LoadMacro = GENERIC_INFO_XML
-                GENERIC_INFO_XML = Nothing
+                LoadMacro = XmlDoc
+                XmlDoc = Nothing
             Catch ex As Exception
                 log.Error("#18# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)
                 LoadMacro = Nothing
