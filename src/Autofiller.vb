@@ -173,7 +173,7 @@ Public Class AutoFiller
 		Dim EntryNode As XmlNode
 		Dim InType As String
 
-		Dim frc As String
+		Dim searchTag As String
 		Dim el As IHTMLElement
 		Dim EntryName As String
 
@@ -197,13 +197,13 @@ Public Class AutoFiller
 				' Select entries are looked up by the "select" tag. Other entries use their
 				' XML element name as the HTML tag.
 				If InType = "select-one" Or InType = "select-multiple" Then
-					frc = "select"
+					searchTag = "select"
 				Else
-					frc = EntryNode.Name
+					searchTag = EntryNode.Name
 				End If
 
 
-				For Each el In destination.getElementsByTagName(frc)
+				For Each el In destination.getElementsByTagName(searchTag)
 					'Here's the loop cycling over the form elements
 					'related to the one the user is trying to auto-fill
 
