@@ -299,7 +299,7 @@ Partial Public Class frmController
     Sub SaveForm(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim sBackup As String = ""
-        Dim e_npw As Boolean = False
+        Dim formInSubmitFound As Boolean = False
         For i As Integer = 0 To Me.MappaPtr.Count - 1
             Try
                 Dim obj
@@ -314,7 +314,7 @@ Partial Public Class frmController
                 ' sBackup skips a form with the same name as the one just saved, so consecutive
                 ' windows reporting one submission store it once.
                 If parser.FormInSubmit <> "" And parser.FormInSubmit <> sBackup Then
-                    e_npw = True
+                    formInSubmitFound = True
                     Dim t As New ThreadSaveForm
                     ' Copy gives the save thread its own table, separate from the parser's
                     ' DataSet.
@@ -342,12 +342,12 @@ Partial Public Class frmController
                     Me.Hide()
 
 
-                    Dim dTest As New Thread(AddressOf t.Launch)
-                    dTest.Name = "tbSaveForm"
-                    dTest.Start()
+                    Dim saveThread As New Thread(AddressOf t.Launch)
+                    saveThread.Name = "tbSaveForm"
+                    saveThread.Start()
                     ' Join makes the save synchronous, so the menu is rebuilt below only after the
                     ' save thread has finished.
-                    dTest.Join()
+                    saveThread.Join()
                     Dim xdoc As New XmlDocument
                     Dim macroFile As New TBMacroFile(Me.macrofilename, "", "", "", 0)
                     xdoc = macroFile.Load
@@ -361,7 +361,7 @@ Partial Public Class frmController
             End Try
         Next
         ' The message appears only when no window had a form being submitted.
-        If Not e_npw Then
+        If Not formInSubmitFound Then
             MessageBox.Show(main.str_NoPassInsert, main.str_EmptyPassTitle)
         End If
     End Sub
