@@ -29,7 +29,7 @@ Public Class IEUrl
     Public Shared Function GetURL(ByVal hwnd As Integer) As String
 
 
-        Dim tmp As Integer = 0
+        Dim hwndChild As Integer = 0
 
         If hwnd = 0 Then
             Return ""
@@ -37,23 +37,23 @@ Public Class IEUrl
 
         ' Walks the window chain WorkerW, ReBarWindow32, ComboBoxEx32, ComboBox, Edit to reach the
         ' address bar edit box.
-        tmp = FindWindowEx(hwnd, 0, "WorkerW", Nothing)
-        tmp = FindWindowEx(tmp, 0, "ReBarWindow32", Nothing)
+        hwndChild = FindWindowEx(hwnd, 0, "WorkerW", Nothing)
+        hwndChild = FindWindowEx(hwndChild, 0, "ReBarWindow32", Nothing)
 
         ' Some layouts put the combo box under an "Address Band Root" window and others put it
         ' straight under the rebar, so both paths are tried.
-        Dim topHandle As Integer = FindWindowEx(tmp, 0, "Address Band Root", Nothing)
+        Dim topHandle As Integer = FindWindowEx(hwndChild, 0, "Address Band Root", Nothing)
         If topHandle = 0 Then
-            tmp = FindWindowEx(tmp, 0, "ComboBoxEx32", Nothing)
-            tmp = FindWindowEx(tmp, 0, "ComboBox", Nothing)
-            tmp = FindWindowEx(tmp, 0, "Edit", Nothing)
+            hwndChild = FindWindowEx(hwndChild, 0, "ComboBoxEx32", Nothing)
+            hwndChild = FindWindowEx(hwndChild, 0, "ComboBox", Nothing)
+            hwndChild = FindWindowEx(hwndChild, 0, "Edit", Nothing)
         Else
-            tmp = topHandle
-            tmp = FindWindowEx(tmp, 0, "ComboBoxEx32", Nothing)
-            tmp = FindWindowEx(tmp, 0, "ComboBox", Nothing)
-            tmp = FindWindowEx(tmp, 0, "Edit", Nothing)
+            hwndChild = topHandle
+            hwndChild = FindWindowEx(hwndChild, 0, "ComboBoxEx32", Nothing)
+            hwndChild = FindWindowEx(hwndChild, 0, "ComboBox", Nothing)
+            hwndChild = FindWindowEx(hwndChild, 0, "Edit", Nothing)
         End If
-        Return GetText(tmp)
+        Return GetText(hwndChild)
 
     End Function
 
