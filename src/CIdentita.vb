@@ -149,13 +149,13 @@ Public Class CIdentita
     End Function
 
     ''' <summary>
-    ''' Only row 0 of NomeTabella is compared. When any field differs, uguali becomes True and the
+    ''' Only row 0 of NomeTabella is compared. When any field differs, cambiati becomes True and the
     ''' whole nuovoDataset, every table included, replaces the file.
     ''' </summary>
     Public Sub ScriviDati(ByVal NomeTabella As String, ByVal nuovoDataset As DataSet)
         Try
             Dim i As Integer
-            Dim uguali As Boolean = False
+            Dim cambiati As Boolean = False
             Dim ds As DataSet
             Dim xml As String = "" '== File Xml in uscita e ingresso
             Dim ris As Integer
@@ -171,14 +171,14 @@ Public Class CIdentita
                 ' A stored table with fewer columns or no row throws here, and the file stays as
                 ' it was.
                 If ds.Tables(NomeTabella).Rows(0).Item(i) <> nuovoDataset.Tables(NomeTabella).Rows(0).Item(i) Then
-                    uguali = True
+                    cambiati = True
                 End If
             Next
 
             '**********************************************************
             '*** Se sono uguali non fa nulla ***
             '**********************************************************
-            If uguali = True Then
+            If cambiati = True Then
                 xml = nuovoDataset.GetXml()
                 Utility.EncStringInFile(xml, Me.m_pathDat, main.mnkCertificato.EncryptedKey(main.myCPin.PIN))
             End If
