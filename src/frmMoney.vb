@@ -17,7 +17,7 @@ Public Class frmMoney
         End Get
     End Property
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
+    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         ' Invalid text keeps the dialog open; Money stays at 0.0.
         If Not IsNumeric(txtMoney.Text) Then
             Exit Sub
