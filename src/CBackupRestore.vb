@@ -388,19 +388,19 @@ Public Class CBackupRestore
             Else
                 Dim strE As String = frm_backup_MacrosNotSaved
                 Dim iTmp As Integer
-                Dim strTmp2 As String
+                Dim strNomeFile As String
                 Dim found As Boolean
                 Dim j As Integer
                 Dim strNM As String
                 For iTmp = 1 To macroInError.Count
-                    strTmp2 = macroInError.Item(iTmp - 1)
+                    strNomeFile = macroInError.Item(iTmp - 1)
                     found = False
                     j = 0
                     strNM = ""
                     ' The failed file name is matched against MacroFileName. Files that belong to
                     ' no macro, such as config.dat, show an empty name in the list.
                     Do Until found Or j >= macros.NumeroMacro
-                        If strTmp2.Equals(macros.ListaMacro(j).MacroFileName) Then
+                        If strNomeFile.Equals(macros.ListaMacro(j).MacroFileName) Then
                             strNM = macros.ListaMacro(j).MacroName
                             found = True
                         End If
