@@ -53,9 +53,7 @@ Partial Public Class frmErrorBackup
 
     Private Sub lnkHTTPS_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkHTTPS.LinkClicked
         Try
-            Dim strURL As String = DEFAULT_TEST_BACKUP_URL
-
-            Belleno.IE.IEUtility.ApriBrowser(strURL)
+            Belleno.IE.IEUtility.ApriBrowser(DEFAULT_TEST_BACKUP_URL)
 
         Catch ex As Exception
             ' A browser failure is only logged, so the user sees no error.
