@@ -182,7 +182,7 @@ Public Class frmDate
 
             ' The placeholder year is skipped because CInt would fail on it; the check matters
             ' only while February is selected.
-            If Me.cbYear.Text <> DEFAULT_YEAR AndAlso Me.cbMese.SelectedIndex = CInt(main.MESI.Febbraio) Then
+            If Me.cbYear.Text <> DEFAULT_YEAR AndAlso Me.cbMese.SelectedIndex = main.MESI.Febbraio Then
 
                 ' Any other non-numeric year throws here, before the list is touched, and the
                 ' error is only logged.
