@@ -116,7 +116,7 @@ Public Class CBackupRestore
                 Dim encNotes As Byte() = Nothing
                 Dim notes As String
                 Dim strTmp As String
-                Dim lenEnc As Integer
+                Dim risMacro As Integer
                 For i = 0 To macros.NumeroMacro - 1
 
                     camposServer.AppName = macros.ListaMacro(i).ApplicationName
@@ -156,12 +156,12 @@ Public Class CBackupRestore
                     If macros.ListaMacro(i).ApplicationName.ToLower.Equals("iexplorer") Then
                         'Caricamento file macro XML se la macro è relativa alla Toolbar di IExporer
                         strTmp = ""
-                        lenEnc = Cryptography.Utility.DecFileInString(strTmp, macros.ListaMacro(i).MacroFileName, mnkCertificato.EncryptedKey(myCPin.PIN))
-                        lenEnc = Cryptography.Utility.EncStrToByte(strTmp, encByte, myCPin.PIN)
+                        risMacro = Cryptography.Utility.DecFileInString(strTmp, macros.ListaMacro(i).MacroFileName, mnkCertificato.EncryptedKey(myCPin.PIN))
+                        risMacro = Cryptography.Utility.EncStrToByte(strTmp, encByte, myCPin.PIN)
 
                     Else
-                        lenEnc = Cryptography.Utility.DecFileInByte(encByte, m_pathBackupRestore & macros.ListaMacro(i).MacroFileName, mnkCertificato.EncryptedKey(myCPin.PIN))
-                        lenEnc = Cryptography.Aes.Encrypt(encByte, myCPin.PIN)
+                        risMacro = Cryptography.Utility.DecFileInByte(encByte, m_pathBackupRestore & macros.ListaMacro(i).MacroFileName, mnkCertificato.EncryptedKey(myCPin.PIN))
+                        risMacro = Cryptography.Aes.Encrypt(encByte, myCPin.PIN)
                     End If
                     ' An empty payload gives -7 and the macro is not sent, but the loop goes on to
                     ' the next one.
@@ -237,9 +237,9 @@ Public Class CBackupRestore
 
                     If System.IO.File.Exists(identita) Then
                         Dim identitaStr As String = ""
-                        Dim lenR As Integer
-                        lenR = Cryptography.Utility.DecFileInString(identitaStr, identita, mnkCertificato.EncryptedKey(myCPin.PIN))
-                        lenR = Cryptography.Utility.EncStrToByte(identitaStr, identitaByte, myCPin.PIN)
+                        Dim risIdentita As Integer
+                        risIdentita = Cryptography.Utility.DecFileInString(identitaStr, identita, mnkCertificato.EncryptedKey(myCPin.PIN))
+                        risIdentita = Cryptography.Utility.EncStrToByte(identitaStr, identitaByte, myCPin.PIN)
                         ' PutIdentita uses its own codes (-3 transaction, -4 serial number), which
                         ' differ from PutMacro. The result is only logged, and a failed identity
                         ' upload does not change iEsito.
@@ -373,8 +373,8 @@ Public Class CBackupRestore
                         Case ".mdat"
                             'identita.mdat (file in String che necessita della chiave privata locale estesa
                             encString = ""
-                            Dim lenW As Integer = Cryptography.Utility.DecFileInString(encString, fileSource, mnkCertificato.EncryptedKey(myCPin.PIN))
-                            lenW = Cryptography.Utility.EncStringInFile(encString, fileDest, myCPin.PIN)
+                            Dim ris As Integer = Cryptography.Utility.DecFileInString(encString, fileSource, mnkCertificato.EncryptedKey(myCPin.PIN))
+                            ris = Cryptography.Utility.EncStringInFile(encString, fileDest, myCPin.PIN)
                     End Select
                         pb.Value = pb.Value + 1
                         pb.Refresh()
@@ -502,28 +502,28 @@ Public Class CBackupRestore
                         ' where DecFile returns 0 on success. If that fails, the same bytes are
                         ' decrypted with DecByteToString instead, and an XML parse checks whether
                         ' the PIN produced readable data.
-                        Dim lenW As Integer = IO.File.ByteToFile(identita, files)
-                        lenW = mySecurity.DecFile(myCPin.PIN, files, fileXML, Crypter.CryptAlgorithms.Rijndael)
-                        If lenW.Equals(0) Then
-                            lenW = IO.File.FileToString(identitaString, fileXML)
+                        Dim ris As Integer = IO.File.ByteToFile(identita, files)
+                        ris = mySecurity.DecFile(myCPin.PIN, files, fileXML, Crypter.CryptAlgorithms.Rijndael)
+                        If ris.Equals(0) Then
+                            ris = IO.File.FileToString(identitaString, fileXML)
                             System.IO.File.Delete(fileXML)
                         Else
                             ' Provo a vedere se il pin è giusto
-                            lenW = Cryptography.Utility.DecByteToString(identitaString, identita, myCPin.PIN)
-                            ' A wrong PIN shows up as text that does not parse as XML. lenW
+                            ris = Cryptography.Utility.DecByteToString(identitaString, identita, myCPin.PIN)
+                            ' A wrong PIN shows up as text that does not parse as XML. ris
                             ' becomes -1, which leads to -17, and the macro loop is skipped.
-                            If lenW >= 0 Then
+                            If ris >= 0 Then
                                 Try
                                     Dim xmlDoc As New System.Xml.XmlDocument()
                                     xmlDoc.InnerXml = identitaString
                                     Debug.WriteLine(xmlDoc.InnerXml)
                                 Catch parseEx As Exception
-                                    lenW = -1
+                                    ris = -1
                                 End Try
                             End If
                         End If
-                        If lenW >= 0 Then
-                            lenW = Cryptography.Utility.EncStringInFile(identitaString, fileName, mnkCertificato.EncryptedKey(myCPin.PIN))
+                        If ris >= 0 Then
+                            ris = Cryptography.Utility.EncStringInFile(identitaString, fileName, mnkCertificato.EncryptedKey(myCPin.PIN))
                             System.IO.File.Delete(files)
                         Else
                             log.Error("Il pin non corrisponde!")
@@ -1040,8 +1040,8 @@ Public Class CBackupRestore
                             Case ".mdat"
                                 'identita.mdat (file in String che necessita della chiave privata locale estesa)
                                 Dim macroStr As String = ""
-                                Dim lenW As Integer = Cryptography.Utility.DecFileInString(macroStr, originalFile, mnkCertificato.EncryptedKey(myCPin.PIN))
-                                lenW = Cryptography.Utility.EncStringInFile(macroStr, destinationFile, myCPin.PIN)
+                                Dim ris As Integer = Cryptography.Utility.DecFileInString(macroStr, originalFile, mnkCertificato.EncryptedKey(myCPin.PIN))
+                                ris = Cryptography.Utility.EncStringInFile(macroStr, destinationFile, myCPin.PIN)
                         End Select
                     Next
                 Else
