@@ -474,7 +474,7 @@ Public Class CBackupRestore
                 Dim identita() As Byte = Nothing
                 Dim identitaString As String
                 Dim fileName As String
-                Dim files As String
+                Dim fileRest As String
                 Dim fileXML As String
 
                 ' GetIdentita failures are only logged. iEsito stays 0, so the macros are still
@@ -495,15 +495,15 @@ Public Class CBackupRestore
                     Case 0
                         'Richiesta eseguita con successo
                         fileName = Me.m_restoreFilePath & "identita.mdat"
-                        files = Me.m_restoreFilePath & "identita.rest"
+                        fileRest = Me.m_restoreFilePath & "identita.rest"
                         fileXML = Me.m_restoreFilePath & "identita.xml"
                         identitaString = ""
                         ' The identity is first tried as a Crypter Rijndael file written to disk,
                         ' where DecFile returns 0 on success. If that fails, the same bytes are
                         ' decrypted with DecByteToString instead, and an XML parse checks whether
                         ' the PIN produced readable data.
-                        Dim ris As Integer = IO.File.ByteToFile(identita, files)
-                        ris = mySecurity.DecFile(myCPin.PIN, files, fileXML, Crypter.CryptAlgorithms.Rijndael)
+                        Dim ris As Integer = IO.File.ByteToFile(identita, fileRest)
+                        ris = mySecurity.DecFile(myCPin.PIN, fileRest, fileXML, Crypter.CryptAlgorithms.Rijndael)
                         If ris.Equals(0) Then
                             ris = IO.File.FileToString(identitaString, fileXML)
                             System.IO.File.Delete(fileXML)
@@ -524,7 +524,7 @@ Public Class CBackupRestore
                         End If
                         If ris >= 0 Then
                             ris = Cryptography.Utility.EncStringInFile(identitaString, fileName, mnkCertificato.EncryptedKey(myCPin.PIN))
-                            System.IO.File.Delete(files)
+                            System.IO.File.Delete(fileRest)
                         Else
                             log.Error("Il pin non corrisponde!")
                             res.iEsito = -17
