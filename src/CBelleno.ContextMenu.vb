@@ -64,9 +64,9 @@ Partial Public Class CBelleno
 
             ' CheckPin returns 0 when the PIN is verified, -1 or -2 when it was not typed or was
             ' cancelled, and -100 when the agent must close.
-            Dim PIN As Integer = myCPin.CheckPin(frm_Agent_mnu_ImportPFX)
+            Dim iResult As Integer = myCPin.CheckPin(frm_Agent_mnu_ImportPFX)
 
-            If PIN = 0 Then
+            If iResult = 0 Then
 
                 ' The verified PIN is captured now, before any other dialog runs, and is then
                 ' passed to the certificate import.
@@ -142,9 +142,9 @@ Partial Public Class CBelleno
                 ' Libera dialog selezione file
                 frmImportPFX.Dispose()
 
-            ElseIf PIN = -1 Or PIN = -2 Then
+            ElseIf iResult = -1 Or iResult = -2 Then
                 'il PIN non è stato digitato o l'utente ha premuto su annulla
-            ElseIf PIN = -100 Then
+            ElseIf iResult = -100 Then
                 ' -100 shuts the agent down with exit code -5. Every PIN-checking handler uses
                 ' this mapping.
                 CloseMe(-5)
