@@ -129,12 +129,12 @@ Public Class frmHelp
         Try
             Me.TopMost = False
 
-            Dim logFileName As String = System.Environment.SystemDirectory & "\devmgmt.msc"
+            Dim consoleFileName As String = System.Environment.SystemDirectory & "\devmgmt.msc"
 
             p = New Process
             psi = New ProcessStartInfo
             psi.FileName = "mmc"
-            psi.Arguments = logFileName
+            psi.Arguments = consoleFileName
             psi.WindowStyle = ProcessWindowStyle.Normal
             p.StartInfo = psi
             p.Start()
@@ -162,12 +162,12 @@ Public Class frmHelp
         Try
             Me.TopMost = False
 
-            Dim logFileName As String = System.Environment.SystemDirectory & "\certmgr.msc"
+            Dim consoleFileName As String = System.Environment.SystemDirectory & "\certmgr.msc"
 
             p = New Process
             psi = New ProcessStartInfo
             psi.FileName = "mmc"
-            psi.Arguments = logFileName
+            psi.Arguments = consoleFileName
             psi.WindowStyle = ProcessWindowStyle.Normal
             p.StartInfo = psi
             p.Start()
