@@ -70,10 +70,10 @@ Public Class frmHelp
         Me.CmdApriAssistenza.Image = CType(CImage.GetResource("anonymus_help_" & px & "_" & theme), Image)
         Me.cmdApriCERT.Image = CType(CImage.GetResource("certificate_" & px & "_" & theme), Image)
         Me.cmdApriDEV.Image = CType(CImage.GetResource("pen_drive_config_" & px & "_" & theme), Image)
-        Dim imgInfo As Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
+        Dim imgLog As Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
         ' Only the log button checks the lookup. If there is no themed notepad icon, it stays
         ' without an image.
-        If imgInfo IsNot Nothing Then cmdApriLOG.Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
+        If imgLog IsNot Nothing Then cmdApriLOG.Image = CType(CImage.GetResource("notepad_" & px & "_" & theme), Image)
     End Sub
 
 #End Region
