@@ -1071,7 +1071,7 @@ Module main
 
             log.Info(logLine)
 
-            If Not PrevInstance2() Then
+            If Not PrevInstance() Then
                 If CheckNotDiskProtection() = True Then
                     ' ICONA NELLA TASKBAR PER INDICARE LA PRESENZA DELL'APPLICAZIONE
                     mnkIcon = New NotifyIcon
@@ -1441,7 +1441,7 @@ Module main
     End Function
 
     ' Function to detect previous instance of Belleno
-    Private Function PrevInstance2() As Boolean
+    Private Function PrevInstance() As Boolean
         Try
             ' The name has no "Global\" prefix, so it lives in the session namespace. This allows
             ' one instance per logon session, not per machine.
