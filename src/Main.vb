@@ -1352,15 +1352,15 @@ Module main
                         .UseShellExecute = False
                     End With
 
-                    Dim t As Diagnostics.Process = Diagnostics.Process.Start(startInfo)
+                    Dim uninstallProcess As Diagnostics.Process = Diagnostics.Process.Start(startInfo)
                     ' Waits for the batch file, so the browser cleanup and key removal happen
                     ' after the uninstall has finished.
-                    t.WaitForExit()
+                    uninstallProcess.WaitForExit()
 
                     ' Rilascio le risorse
                     startInfo = Nothing
-                    t.Dispose()
-                    t = Nothing
+                    uninstallProcess.Dispose()
+                    uninstallProcess = Nothing
 
                     ' Chiudo le istanze di IE per le eventuali condizioni di sporco
                     ' Chiudo la più vecchia mentre tutte le istanze nuove vengono chiuse automaticamente
