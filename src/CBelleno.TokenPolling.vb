@@ -66,8 +66,8 @@ Partial Public Class CBelleno
                                 Case -2
                                     'Se il driver client token non è avviato
                                     'Lo si avvia e lo si testa nuovamente
-                                    Dim strTmpToken As String = TokenEPass1K.FileDriver
-                                    If System.IO.File.Exists(strTmpToken) Then
+                                    Dim strFileDriver As String = TokenEPass1K.FileDriver
+                                    If System.IO.File.Exists(strFileDriver) Then
                                         ' Any running driver process is killed first, so the
                                         ' restart leaves one instance.
                                         Dim clientToken As System.Diagnostics.Process = TokenEPass1K.DriverTokenAvviato("ep1k_certd")
@@ -75,7 +75,7 @@ Partial Public Class CBelleno
                                             clientToken.Kill()
                                             clientToken = Nothing
                                         End If
-                                        TokenEPass1K.AvviaDriver(strTmpToken)
+                                        TokenEPass1K.AvviaDriver(strFileDriver)
 
                                         ' The second check runs only after this fixed pause, and
                                         ' no polling happens meanwhile.
@@ -129,14 +129,14 @@ Partial Public Class CBelleno
                                         m_mnkState = False
                                         SetShowContextMenu(False, True)
                                         'Chiude il driver client Eutron
-                                        Dim strTmpToken As String = TokenEPass1K.FileDriver
-                                        If System.IO.File.Exists(strTmpToken) Then
+                                        Dim strFileDriver As String = TokenEPass1K.FileDriver
+                                        If System.IO.File.Exists(strFileDriver) Then
                                             Dim clientToken As System.Diagnostics.Process = TokenEPass1K.DriverTokenAvviato("ep1k_certd")
                                             If Not clientToken Is Nothing Then
                                                 clientToken.Kill()
                                                 clientToken = Nothing
                                             End If
-                                            TokenEPass1K.AvviaDriver(strTmpToken)
+                                            TokenEPass1K.AvviaDriver(strFileDriver)
                                             clientToken = Nothing
                                         End If
                                     End If
