@@ -604,7 +604,7 @@ Partial Public Class CBelleno
         Try
 
             If macros.NumeroMacro > 0 Then
-                Dim s As Integer = 0
+                Dim iKept As Integer = 0
 
                 Dim tmpMnkProcesses(macros.NumeroMacro - 1) As ActiveProcess
                 Dim tmpValueProcesses As ActiveProcess
@@ -635,9 +635,9 @@ Partial Public Class CBelleno
                         tmpValueProcesses.IEToolbarSize = macros.ListaMacro(i).IEToolbarSize
                         tmpValueProcesses.Note = macros.ListaMacro(i).Notes
 
-                        tmpMnkProcesses(s) = tmpValueProcesses
+                        tmpMnkProcesses(iKept) = tmpValueProcesses
 
-                        s = s + 1
+                        iKept = iKept + 1
 
                         tmpValueProcesses = Nothing
 
@@ -648,8 +648,8 @@ Partial Public Class CBelleno
                 ' This shrinks the array to the macros actually kept. For example, 5 macros with 2
                 ' named "iexplorer" give 3 entries. If all are skipped, ReDim (-1) yields an empty
                 ' array and the function still returns True.
-                ReDim m_mnkProcesses(s - 1)
-                For i = 0 To s - 1
+                ReDim m_mnkProcesses(iKept - 1)
+                For i = 0 To iKept - 1
                     Me.m_mnkProcesses(i) = tmpMnkProcesses(i)
                 Next
 
