@@ -19,9 +19,9 @@ Public Class Utility
 
             Dim os As OperatingSystem
 
-            Dim strTemp As String
+            Dim strVersione As String
 
-            strTemp = ""
+            strVersione = ""
 
             os = Environment.OSVersion
 
@@ -31,32 +31,32 @@ Public Class Utility
                     ' is Me. Any other minor number leaves the string empty.
                     Select Case os.Version.Minor
                         Case 0
-                            strTemp = "Windows 95"
+                            strVersione = "Windows 95"
                         Case 10
                             Select Case os.Version.Revision.ToString
                                 Case "2222A"
-                                    strTemp = "Windows 98 Second Edition"
+                                    strVersione = "Windows 98 Second Edition"
                                 Case Else
-                                    strTemp = "Windows 98"
+                                    strVersione = "Windows 98"
                             End Select
                         Case 90
-                            strTemp = "Windows Me"
+                            strVersione = "Windows Me"
                     End Select
                 Case PlatformID.Win32NT
                     Select Case os.Version.Major
                         Case 3
-                            strTemp = "Windows NT 3.51"
+                            strVersione = "Windows NT 3.51"
                         Case 4
-                            strTemp = "Windows NT 4.0"
+                            strVersione = "Windows NT 4.0"
                         Case 5
                             If os.Version.Minor = 0 Then
                                 ' CheckUserRights looks for this exact text, so changing it
                                 ' changes the administrator check.
-                                strTemp = "Windows 2000"
+                                strVersione = "Windows 2000"
                             Else
                                 ' Every 5.x other than 5.0, such as 5.1 and 5.2, is reported as
                                 ' XP.
-                                strTemp = "Windows XP"
+                                strVersione = "Windows XP"
                             End If
 
                             Dim OsVer As New Win32.SO.OSVERSIONINFO()
@@ -68,21 +68,21 @@ Public Class Utility
                             Win32.SO.GetVersionEx(OsVer)
 
                             If (Len(OsVer.szCSDVersion) = 0) Then
-                                strTemp &= " - No Service Pack Installed"
+                                strVersione &= " - No Service Pack Installed"
                             Else
-                                strTemp &= " - " & OsVer.szCSDVersion
+                                strVersione &= " - " & OsVer.szCSDVersion
                             End If
                         ' Every version with major 6 or higher is reported as "Vista", with no
                         ' service pack text.
                         Case Is >= 6
-                            strTemp = "Vista"
+                            strVersione = "Vista"
                     End Select
                 ' Unknown platforms give an empty string, the same result as a caught exception.
                 Case Else
-                    strTemp = ""
+                    strVersione = ""
             End Select
 
-            Return strTemp
+            Return strVersione
 
         Catch ex As Exception
             log.Error("#1# Catturata eccezione: " & ex.Message & vbNewLine & "Sorgente eccezione: " & ex.StackTrace)
