@@ -66,7 +66,7 @@ Partial Public Class CBelleno
             ' cancelled, and -100 when the agent must close.
             Dim iResult As Integer = myCPin.CheckPin(frm_Agent_mnu_ImportPFX)
 
-            If iResult = 0 Then
+            If iResult = CPin.PIN_OK Then
 
                 ' The verified PIN is captured now, before any other dialog runs, and is then
                 ' passed to the certificate import.
@@ -142,9 +142,9 @@ Partial Public Class CBelleno
                 ' Libera dialog selezione file
                 frmImportPFX.Dispose()
 
-            ElseIf iResult = -1 Or iResult = -2 Then
+            ElseIf iResult = CPin.PIN_NOTDEF Or iResult = CPin.PIN_ESCAPE Then
                 'il PIN non è stato digitato o l'utente ha premuto su annulla
-            ElseIf iResult = -100 Then
+            ElseIf iResult = CPin.PIN_WRONG Then
                 ' -100 shuts the agent down with exit code -5. Every PIN-checking handler uses
                 ' this mapping.
                 CloseMe(-5)
@@ -197,16 +197,16 @@ Partial Public Class CBelleno
             ' An empty string is passed as the prompt text here.
             Dim result As Integer = myCPin.CheckPin("")
 
-            If (result = 0) Then
+            If (result = CPin.PIN_OK) Then
 
                 'GINA Management Form
                 Dim frmGina As New frmGinaManager
                 frmGina.ShowDialog()
                 frmGina = Nothing
 
-            ElseIf result = -1 Or result = -2 Then
+            ElseIf result = CPin.PIN_NOTDEF Or result = CPin.PIN_ESCAPE Then
                 'annullato
-            ElseIf result = -100 Then
+            ElseIf result = CPin.PIN_WRONG Then
                 CloseMe(-5)
             End If
 

@@ -560,8 +560,8 @@ Partial Public Class CBelleno
                             errBck = Nothing
                         End If
                 End Select
-            ElseIf (iResult = -1 OrElse iResult = -2) Then
-            ElseIf iResult = -100 Then
+            ElseIf (iResult = CPin.PIN_NOTDEF OrElse iResult = CPin.PIN_ESCAPE) Then
+            ElseIf iResult = CPin.PIN_WRONG Then
                 CloseMe(-5)
             End If
         Catch ex As Exception
@@ -614,8 +614,8 @@ Partial Public Class CBelleno
                     Case APP_ERR_CODE.APP_ERR_ERROR
                         MsgBox(frm_restore_msg_err_100, MsgBoxStyle.Critical)
                 End Select
-            ElseIf (iResult = -1 OrElse iResult = -2) Then
-            ElseIf iResult = -100 Then
+            ElseIf (iResult = CPin.PIN_NOTDEF OrElse iResult = CPin.PIN_ESCAPE) Then
+            ElseIf iResult = CPin.PIN_WRONG Then
                 CloseMe(-5)
             End If
         Catch ex As Exception

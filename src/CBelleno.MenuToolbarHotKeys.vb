@@ -157,7 +157,7 @@ Partial Public Class CBelleno
             ' Only 0 opens the main window. -1 and -2 do nothing, -100 closes the agent with
             ' code -5, and any other value is ignored.
             Select Case ris
-                Case 0
+                Case CPin.PIN_OK
 
                     ' The menus and toolbar stay disabled and myToken stays busy while the
                     ' modal window is open, because ShowDialog blocks until it closes.
@@ -182,8 +182,8 @@ Partial Public Class CBelleno
                     ReMapProcess()
                     RefreshContextMenu()
 
-                Case -1, -2
-                Case -100
+                Case CPin.PIN_NOTDEF, CPin.PIN_ESCAPE
+                Case CPin.PIN_WRONG
                     CloseMe(-5)
             End Select
 

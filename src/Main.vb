@@ -1274,7 +1274,7 @@ Module main
             ' Only a result of 0 continues. Any other result leaves the file untouched and shows
             ' no message here.
             Dim esito As Integer = myCPin.CheckPin("")
-            If esito = 0 Then
+            If esito = CPin.PIN_OK Then
                 ' inizializzo certificato e chiave privata (il dispositivo è collegato)
                 mnkCertificato = New Belleno.Security.Certificato()
 
