@@ -438,7 +438,7 @@ Public Class CConfig
             XMLManage.AddNewNode(root, "hkStopRec", m_hkStopRec)
 
             'hashedPin
-            m_hashedPin = MD5.HashString("12345678", False)
+            m_hashedPin = MD5.HashString(DEFAULT_PIN, False)
             XMLManage.AddNewNode(root, "hashedPin", m_hashedPin)
 
             'currentLanguage
@@ -586,7 +586,7 @@ Public Class CConfig
 
             'hashedPin
             If dtSet.Tables(TABLE_CONFIG).Columns("Key") Is Nothing Then
-                m_hashedPin = MD5.HashString("12345678", False)
+                m_hashedPin = MD5.HashString(DEFAULT_PIN, False)
             Else
                 m_hashedPin = CStr(config("Key"))
             End If
