@@ -642,7 +642,7 @@ Public Class CConfig
 
             'AutoSubmitAlert
             If dtSet.Tables(TABLE_CONFIG).Columns("ShowAutoSubmitAlert") Is Nothing Then
-                m_AlertAutoSubmit = True
+                m_AlertAutoSubmit = DEFAULT_SHOWALERTSUBMIT
             Else
                 m_AlertAutoSubmit = CBool(config("ShowAutoSubmitAlert"))
 
@@ -650,20 +650,20 @@ Public Class CConfig
 
             'SaveOnSubmit
             If dtSet.Tables(TABLE_CONFIG).Columns("SaveOnSubmit") Is Nothing Then
-                m_SaveOnSubmit = True
+                m_SaveOnSubmit = DEFAULT_SEVEONSUBMIT
             Else
                 m_SaveOnSubmit = CBool(config("SaveOnSubmit"))
             End If
 
             'ToolBAr position
             If dtSet.Tables(TABLE_CONFIG).Columns("Xpos") Is Nothing Then
-                m_tbxpos = 0
+                m_tbxpos = DEFAULT_TBXPOS
             Else
                 m_tbxpos = CInt(config("Xpos"))
             End If
 
             If dtSet.Tables(TABLE_CONFIG).Columns("Ypos") Is Nothing Then
-                m_tbypos = 0
+                m_tbypos = DEFAULT_TBYPOS
             Else
                 m_tbypos = CInt(config("Ypos"))
             End If
