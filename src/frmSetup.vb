@@ -154,7 +154,7 @@ Public Class frmSetup
             ' The entry is a number of seconds and must lie strictly between 2.999 and
             ' 2147483.647. The smallest whole entry is 3, stored as 3000 ms. The upper bound keeps
             ' the millisecond value within Int32; a longer or pasted non-numeric entry is refused.
-            If IsNumeric(txtPin.Text) AndAlso ((DEFAULT_MIN_PIN_TIMEOUT / 1000) < CDbl(txtPin.Text) And CDbl(txtPin.Text) < (2147483647 / 1000)) Then
+            If IsNumeric(txtPin.Text) AndAlso ((DEFAULT_MIN_PIN_TIMEOUT / 1000) < CDbl(txtPin.Text) And CDbl(txtPin.Text) < (Integer.MaxValue / 1000)) Then
                 configMnk.PinTimeOut = CInt((CDbl(txtPin.Text) * 1000))
                 txtPin.ForeColor = Color.Green
                 btnClose.Enabled = True
@@ -187,7 +187,7 @@ Public Class frmSetup
 
     Private Sub txtPin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPin.KeyPress
         ' Only the digits '0'..'9' (between '/' and ':') and backspace (8) get through.
-        If (e.KeyChar > "/"c And e.KeyChar < ":"c) Or e.KeyChar = ChrW(8) Then
+        If (e.KeyChar > "/"c And e.KeyChar < ":"c) Or e.KeyChar = ControlChars.Back Then
             e.Handled = False
         Else
             e.Handled = True
@@ -195,7 +195,7 @@ Public Class frmSetup
     End Sub
 
     Private Sub txtAMTimeout_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtAMTimeout.KeyPress
-        If e.KeyChar > "/"c And e.KeyChar < ":"c Or e.KeyChar = ChrW(8) Then
+        If e.KeyChar > "/"c And e.KeyChar < ":"c Or e.KeyChar = ControlChars.Back Then
             e.Handled = False
         Else
             e.Handled = True
