@@ -23,9 +23,6 @@ Module main
     ' Valore predefinito del PIN al momento della registrazione
     Public Const DEFAULT_PIN As String = "12345678"
 
-    ''' <summary>
-    ''' Also written literally in the startup log line in Main, so change both together.
-    ''' </summary>
     Public Const APPLICATION_VERSION As String = "2.1"
 
     ' Mesi dell'anno, nell'ordine della lista dei mesi di frmDate
@@ -1043,8 +1040,7 @@ Module main
             End If
 
             log.Info(logLine)
-            ' The version here is a literal; keep it in step with APPLICATION_VERSION.
-            log.Info("Avvio dell'applicazione " & System.Windows.Forms.Application.ExecutablePath & " - Versione: 2.1")
+            log.Info("Avvio dell'applicazione " & System.Windows.Forms.Application.ExecutablePath & " - Versione: " & APPLICATION_VERSION)
 
             ' Only logged; nothing below depends on administrator rights.
             Dim isAdmin As Boolean = UserPermission.CheckUserRights()
