@@ -242,7 +242,7 @@ Partial Public Class CBelleno
                 MsgBox(frm_change_PIN_msg_Change_Pin_OK)
                 ' Only the MOBILE version re-encrypts the Windows-logon data and the certificates
                 ' with the new PIN. Macros are re-encrypted for every version.
-                If CType(mnkCertificato.VersioneBelleno, Certificato.VERSIONE_BELLENO).Equals(Certificato.VERSIONE_BELLENO.MOBILE) Then
+                If mnkCertificato.VersioneBelleno.Equals(Certificato.VERSIONE_BELLENO.MOBILE) Then
                     CambiaPinGina(vecchioPIN, myCPin.PIN)
                     CMobile.RecryptCerts(vecchioPIN, myCPin.PIN)
                 End If
