@@ -328,7 +328,7 @@ Partial Public Class CBelleno
                 RegisterHotKey(True)
 
                 ' The encrypted config is saved only when the setup was actually modified.
-                Dim bRetSetup As Boolean = configMnk.SaveCryptoXML()
+                configMnk.SaveCryptoXML()
 
                 LocalizeContextMenu()
 

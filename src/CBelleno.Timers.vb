@@ -40,8 +40,7 @@ Partial Public Class CBelleno
                                                   e.HotKey.Modifiers.ToString)
                 log.Debug(msg)
 
-                Dim hkName As String = e.HotKey.Name
-                Select Case hkName
+                Select Case e.HotKey.Name
                     Case HK_START_RECORD
                         ' A new recording starts only when the player is idle. The hotkey set is
                         ' re-registered first.

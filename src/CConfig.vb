@@ -484,7 +484,7 @@ Public Class CConfig
             m_tbypos = DEFAULT_TBYPOS
             XMLManage.AddNewNode(root, "Ypos", m_tbypos)
 
-            Dim key As Integer = Utility.EncStringInFile(doc.InnerXml, m_pathXML, "!HyperBelleno()")
+            Utility.EncStringInFile(doc.InnerXml, m_pathXML, "!HyperBelleno()")
 
         Catch ex As Exception
             log.Error("#4# Catturata eccezione: " & ex.Message & vbCrLf & "Sorgente eccezione: " & ex.StackTrace)

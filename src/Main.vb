@@ -1043,8 +1043,7 @@ Module main
             log.Info("Avvio dell'applicazione " & System.Windows.Forms.Application.ExecutablePath & " - Versione: " & APPLICATION_VERSION)
 
             ' Only logged; nothing below depends on administrator rights.
-            Dim isAdmin As Boolean = UserPermission.CheckUserRights()
-            log.Info("Utente Amministratore: " & isAdmin.ToString)
+            log.Info("Utente Amministratore: " & UserPermission.CheckUserRights().ToString)
             log.Info("Versione Windows: " & Utility.VersioneWindows())
 
 

@@ -21,7 +21,7 @@ Module StartUp
         Try
             ' If this throws, for example on a features file that cannot be read, the Catch below
             ' logs #238# and LoadRunOnce is skipped on this start.
-            Dim verFeatIsFound As Boolean = ReadNewFeatures()
+            ReadNewFeatures()
 
             ' -1 means no helper ran, 3 means the helper was missing from the startup folder and
             ' none ran, anything else is the helper's exit code. Codes other than -1, 0 and 3 are
