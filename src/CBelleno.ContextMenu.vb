@@ -259,9 +259,9 @@ Partial Public Class CBelleno
                         Dim frmSure As New frmSure(frm_change_PIN_Backup1 & frm_Sure_btnSi & frm_change_PIN_Backup2 & frm_Sure_btnNo & frm_change_PIN_Backup3.Replace("[Belleno]", strProductName))
                         If (frmSure.ShowDialog() = DialogResult.Yes) Then
                             Dim resSure As New CBackupRestore.RESULT  'inizializzo una struttura che mi conterrà il risultato ottenuto dalla classe di backup
-                            Dim CBackupRestore As CBackupRestore = New CBackupRestore(macroFilePath)
+                            Dim backupFile As CBackupRestore = New CBackupRestore(macroFilePath)
 
-                            resSure = CBackupRestore.Backup()
+                            resSure = backupFile.Backup()
                             ' iEsito 0 means the backup succeeded. Any other value shows the same
                             ' error message.
                             If resSure.iEsito = 0 Then
@@ -270,7 +270,7 @@ Partial Public Class CBelleno
                                 MsgBox(frm_backup_msg_err_70)
                             End If
 
-                            CBackupRestore = Nothing
+                            backupFile = Nothing
 
                         End If
                         frmSure.Dispose()
