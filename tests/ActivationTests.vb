@@ -63,11 +63,20 @@ Public Class ActivationTests
     Public Sub ProductKeyRecoveryWithTheServerOutOfReachShowsTheProblem()
         Configure()
         Using server As New StandInServer()
-            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            probe.Start()
-            Dim closed As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-            probe.Stop()
-            Global.Belleno.My.MySettings.Default("Belleno_ws_ProvisioningBelleno_Attivazione") = "http://127.0.0.1:" & closed & "/"
+            ' A server that drops the connection unanswered, a second later: by then the waiting
+            ' message is up (a thread stopped while its window is being made hangs Mono's X11).
+            Dim unanswering As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            unanswering.Start()
+            Dim port As Integer = CType(unanswering.LocalEndpoint, Net.IPEndPoint).Port
+            Dim drop As New Threading.Thread(Sub()
+                                                 Dim client As Net.Sockets.TcpClient = unanswering.AcceptTcpClient()
+                                                 Threading.Thread.Sleep(1000)
+                                                 client.Close()
+                                                 unanswering.Stop()
+                                             End Sub)
+            drop.IsBackground = True
+            drop.Start()
+            Global.Belleno.My.MySettings.Default("Belleno_ws_ProvisioningBelleno_Attivazione") = "http://127.0.0.1:" & port & "/"
             ' The messages run on threads of their own; the one with OK enabled is answered (the
             ' waiting message's thread is stopped by the program, so it is left alone).
             Dim shown As String = ""
