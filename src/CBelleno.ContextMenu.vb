@@ -5,15 +5,7 @@ Imports System.Threading
 Imports System.Drawing
 Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography.X509Certificates
-Imports Microsoft.mshtml
-Imports EPass2003Lib
 Imports Belleno.Security
-Imports Belleno.Win32.UnsafeNativeMethods
-Imports Belleno.Updater
-Imports Belleno.Remote.RemoteCommandReceiver
-Imports Belleno.EventoInterno
-Imports Belleno.SessioneEsterna
-Imports Belleno.InstallerMobile
 
 Partial Public Class CBelleno
     Inherits System.Windows.Forms.Form

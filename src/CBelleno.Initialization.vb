@@ -1,9 +1,6 @@
 Imports Belleno.Sistema
-Imports Belleno.Database
-Imports Belleno.Api
 Imports Belleno.Security
 Imports Belleno.Cryptography
-Imports Belleno.SW_Interface
 Imports System.Drawing.Text
 Imports log4net
 Imports System.Threading

@@ -1,15 +1,7 @@
 Imports System.IO
-Imports Belleno.MacroManagement
-Imports Belleno.Macchine
 Imports Belleno.BellenoUtility
-Imports Belleno.BellenoHotKey
-Imports Belleno.shortcutsUtility
 Imports Belleno.VisualizzazioneMessaggi
-Imports Belleno.MacroEvent
 Imports Belleno.Cryptography
-Imports Belleno.NoServer
-Imports Encrypt.LibEncrypt
-Imports Belleno.com.ms.win32
 
 
 Partial Public Class CBelleno

@@ -5,9 +5,7 @@ Imports System.Resources
 Imports System.Security.Principal
 Imports System.Security.Cryptography
 Imports System.Net
-Imports Belleno.eNorm.Utility
 Imports mshtml
-Imports EPASSMDLib
 Imports Belleno.Sistema.Utility
 Imports log4net
 Imports Microsoft.Win32

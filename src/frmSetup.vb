@@ -1,6 +1,5 @@
 Imports Belleno.Security
 Imports Microsoft.Win32
-Imports Belleno.Utility
 
 Public Class frmSetup
     Inherits System.Windows.Forms.Form
