@@ -3,7 +3,6 @@
 '**************************************************************************************************************
 Imports SHDocVw
 Imports mshtml
-Imports Microsoft.Web.Services2.Dime
 Imports System.Xml
 Imports System.IO
 Imports System.Runtime.InteropServices

@@ -1,6 +1,5 @@
 Option Explicit On
 
-Imports Belleno.CMsg
 
 Public Class frm_SalvaUrl
     ' Variables
